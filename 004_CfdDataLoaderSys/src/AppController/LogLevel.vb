@@ -1,0 +1,7 @@
+Namespace AppController
+    Public Enum LogLevel
+        AllMessages = 1
+        InfoMessages
+        ExceptionsOnly
+    End Enum
+End Namespace

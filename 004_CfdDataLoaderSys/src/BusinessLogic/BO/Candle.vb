@@ -1,0 +1,61 @@
+Namespace BusinessLogic.BO
+''' <summary>
+''' Bid and ask prices of one snapshot read from JSON. Mid, body and wick fields are never set here,
+''' so they keep their defaults.
+''' </summary>
+Public Class Candle
+
+    Private _CandleTimeFrame As String
+
+    Private _SnapshotTime As DateTime
+    Private _BidOpen As Decimal
+    Private _BidClose As Decimal
+    Private _BidHigh As Decimal
+    Private _BidLow As Decimal
+    Private _AskOpen As Decimal
+    Private _AskClose As Decimal
+    Private _AskHigh As Decimal
+    Private _AskLow As Decimal
+    Private _MidOpen As Decimal
+    Private _MidClose As Decimal
+    Private _MidHigh As Decimal
+    Private _MidLow As Decimal
+    Private _BodySize As Decimal
+    Private _BodyType As String
+    Private _UperWick As Decimal
+    Private _LowerWick As Decimal
+
+    Private _helper As String
+    Private _helperJ As Newtonsoft.Json.Linq.JObject
+
+    Sub New(PriceJson As Newtonsoft.Json.Linq.JObject, TimeFrameCode As String)
+
+        _CandleTimeFrame = TimeFrameCode
+
+        _helper = PriceJson("snapshotTime").ToString
+        ' The implicit string-to-DateTime conversion parses with the current culture and throws if
+        ' it fails.
+        _SnapshotTime = _helper.Replace("/", "-") 'CDate format for SQL server is 1976-09-20T00:00:00
+
+        _helperJ = PriceJson("openPrice")
+        ' A missing or non-numeric bid or ask throws. Decimal.Parse uses the current culture's
+        ' decimal separator.
+        _BidOpen = Decimal.Parse(_helperJ("bid"))
+        _AskOpen = Decimal.Parse(_helperJ("ask"))
+
+        _helperJ = PriceJson("closePrice")
+        _BidClose = Decimal.Parse(_helperJ("bid"))
+        _AskClose = Decimal.Parse(_helperJ("ask"))
+
+        _helperJ = PriceJson("highPrice")
+        _BidHigh = Decimal.Parse(_helperJ("bid"))
+        _AskHigh = Decimal.Parse(_helperJ("ask"))
+
+        _helperJ = PriceJson("lowPrice")
+        _BidLow = Decimal.Parse(_helperJ("bid"))
+        _AskLow = Decimal.Parse(_helperJ("ask"))
+
+    End Sub
+
+End Class
+End Namespace
