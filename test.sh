@@ -14,5 +14,7 @@ if [ ${#need[@]} -gt 0 ]; then
 fi
 dotnet build CfdDataLoader.slnx -nologo -v q
 rm -rf .testrun && mkdir -p .testrun/home
+source stubs/start.sh .testrun
+trap stop_stubs EXIT
 export HOME="$PWD/.testrun/home" MONO_IOMAP=all
 xvfb-run -a dotnet test --no-build tests/CfdDataLoader.Tests.vbproj

@@ -829,7 +829,7 @@ Public Class UploadService
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         components = New System.ComponentModel.Container()
-        Me.ServiceName = "Service1"
+        Me.ServiceName = "CfdDataService"
     End Sub
 
 #End Region

@@ -126,7 +126,7 @@ Public Class EditConfig
             Me.Text = "Cfd-Data Loader - Desktop  (2.0.9.3)"
         End If
 
-        _es = New EncryptionServices("<ENCRYPTION-KEY>")
+        _es = New EncryptionServices("ENCRYPTION_KEY_PLACEHOLDER")
         _ShowDataEntryPanel = False
         Button1.Visible = Environment.UserDomainName = "EXAMPLEDOM1"
         lblRestartRequired.Visible = False
@@ -395,8 +395,8 @@ Public Class EditConfig
                 </body>
                 </html>"
 
-            Dim smtp As New SmtpClient("smtp.mail.example")
-            smtp.Port = 25
+            Dim smtp As New SmtpClient(ApplicationConstants.SmtpHost)
+            smtp.Port = ApplicationConstants.SmtpPort
             smtp.EnableSsl = True
             smtp.Send(message)
             MessageBox.Show($"An Email with your Login-Token has been sent to {txtUserEmailAddress.Text}. Please proceed with entering your Login-Token.")

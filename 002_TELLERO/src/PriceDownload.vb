@@ -115,6 +115,7 @@ Public Class PriceDownload
     End Sub
 
     Private Sub btnService_Click(sender As Object, e As EventArgs) Handles btnService.Click
+        ServiceSimulationMethod()
     End Sub
     Private Sub ServiceSimulationMethod()
         Using ApiCtrl As New ApiController(Startup.Programm.MyAppLog, Startup.Programm.MyAppSettings)

@@ -27,12 +27,13 @@ Namespace Startup
             ' ====================================================================================================================================
             '        Startup Formular bestimmen
             Dim frm As Form = New Form
-            ' All four forms are built whatever the start mode is. Only the one chosen below is
+            ' All five forms are built whatever the start mode is. Only the one chosen below is
             ' shown and hooked to the close handlers.
             Dim frmViewTransactions As ViewTransactions = New ViewTransactions
             Dim frmEditConfig As EditConfig = New EditConfig
             Dim frmUploadTransactions As UploadTransactions = New UploadTransactions
             Dim frmPrepareTradingViewChartData As PreapareTradingViewChartData = New PreapareTradingViewChartData
+            Dim frmPriceDownload As PriceDownload = New PriceDownload
             ' These checks run in sequence, so the last matching mode wins. A mode that none of
             ' them matches leaves frm as the empty Form created above.
             If Programm.MyStartupParams.StartupMode = "View" Then
@@ -47,9 +48,9 @@ Namespace Startup
                 frm = frmPrepareTradingViewChartData
                 Programm.MyAppSettings.Context = "PrepareTradingViewChartData"
             End If
-            ' ApiTesting reuses the TradingView chart form but sets the PriceDownload context.
+            ' ApiTesting opens the PriceDownload test form.
             If Programm.MyStartupParams.StartupMode = "ApiTesting" Then
-                frm = frmPrepareTradingViewChartData
+                frm = frmPriceDownload
                 Programm.MyAppSettings.Context = "PriceDownload"
             End If
 

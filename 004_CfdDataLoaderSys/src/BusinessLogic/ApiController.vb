@@ -61,7 +61,7 @@ Namespace BusinessLogic
         Default ReadOnly Property [ApiBaseUrl](ByVal isDemoAccount As Integer) As String
             Get
                 ' Zero selects the live gateway, and any other value selects the demo gateway.
-                If isDemoAccount = 0 Then Return "https://api.ig.com/gateway/deal" Else Return "https://demo-api.ig.com/gateway/deal"
+                If isDemoAccount = 0 Then Return ApplicationConstants.IgLiveURL Else Return ApplicationConstants.IgDemoURL
             End Get
         End Property
 

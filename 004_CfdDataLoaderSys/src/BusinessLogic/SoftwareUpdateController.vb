@@ -51,7 +51,7 @@ Public Class SoftwareUpdateController
 
 #Region "Methods"
     Public Sub CheckUpdateReqired()
-        Dim request = DirectCast(WebRequest.Create("https://updates.example/download/CfdDataLoader/DeploymentManifest.xml"), HttpWebRequest)
+        Dim request = DirectCast(WebRequest.Create(ApplicationConstants.UpdateManifestURL), HttpWebRequest)
         Dim response = DirectCast(request.GetResponse(), HttpWebResponse)
         Dim xmlContent = New StreamReader(response.GetResponseStream()).ReadToEnd()
 

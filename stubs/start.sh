@@ -1,0 +1,13 @@
+# Starts the stand-ins of stubs/ on this machine and points the programs' settings at them.
+# Source it from bash:  source stubs/start.sh [RUNDIR]   (RUNDIR defaults to .stubrun; it gets a
+# fresh copy of the seed data, the stand-ins' logs and the mails they receive). stop_stubs ends them.
+CFD_STUBS="$(cd "$(dirname "${BASH_SOURCE[0]}")" && pwd)"
+CFD_STUB_RUN="$(mkdir -p "${1:-.stubrun}" && cd "${1:-.stubrun}" && pwd)"
+export CFD_SQL_DATA="$CFD_STUB_RUN/sqlserver-data.json"
+cp "$CFD_STUBS/sqlserver-seed.json" "$CFD_SQL_DATA"
+/usr/bin/python3 "$CFD_STUBS/sqlserver.py" "$CFD_SQL_DATA" 14330 > "$CFD_STUB_RUN/sqlserver.log" 2>&1 &
+CFD_STUB_PIDS="$!"
+stop_stubs() { kill $CFD_STUB_PIDS 2>/dev/null || true; }
+for port in 14330; do
+  for _ in $(seq 50); do (exec 3<>"/dev/tcp/127.0.0.1/$port") 2>/dev/null && break; sleep 0.2; done
+done
