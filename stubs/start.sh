@@ -4,10 +4,18 @@
 CFD_STUBS="$(cd "$(dirname "${BASH_SOURCE[0]}")" && pwd)"
 CFD_STUB_RUN="$(mkdir -p "${1:-.stubrun}" && cd "${1:-.stubrun}" && pwd)"
 export CFD_SQL_DATA="$CFD_STUB_RUN/sqlserver-data.json"
+export CFD_UPDATE_MANIFEST_URL="http://127.0.0.1:18080/download/CfdDataLoader/DeploymentManifest.xml"
+export CFD_UPDATE_FTP_URL="ftp://127.0.0.1:18021" CFD_UPDATE_FTP_USER="cfdupdate" CFD_UPDATE_FTP_PASSWORD="Upd4te-Stub"
+export CFD_IG_LIVE_URL="http://127.0.0.1:18080/live" CFD_IG_DEMO_URL="http://127.0.0.1:18080/demo"
+export CFD_IP_ECHO_URL="http://127.0.0.1:18080/ip"
 cp "$CFD_STUBS/sqlserver-seed.json" "$CFD_SQL_DATA"
 /usr/bin/python3 "$CFD_STUBS/sqlserver.py" "$CFD_SQL_DATA" 14330 > "$CFD_STUB_RUN/sqlserver.log" 2>&1 &
 CFD_STUB_PIDS="$!"
+/usr/bin/python3 "$CFD_STUBS/httpserver.py" "$CFD_STUBS/broker-seed.json" "$CFD_STUBS/update" 18080 > "$CFD_STUB_RUN/httpserver.log" 2>&1 &
+CFD_STUB_PIDS="$CFD_STUB_PIDS $!"
+/usr/bin/python3 "$CFD_STUBS/ftpserver.py" "$CFD_STUBS/../bin" "$CFD_UPDATE_FTP_USER" "$CFD_UPDATE_FTP_PASSWORD" 18021 > "$CFD_STUB_RUN/ftpserver.log" 2>&1 &
+CFD_STUB_PIDS="$CFD_STUB_PIDS $!"
 stop_stubs() { kill $CFD_STUB_PIDS 2>/dev/null || true; }
-for port in 14330; do
+for port in 14330 18080 18021; do
   for _ in $(seq 50); do (exec 3<>"/dev/tcp/127.0.0.1/$port") 2>/dev/null && break; sleep 0.2; done
 done
