@@ -10,7 +10,12 @@ Public Class CfdDataServiceController
     Private ReadOnly Property CfdDataServiceObject As ServiceController
         Get
             If IsNothing(_CfdDataServiceObject) Then
-                Dim AllServices As ServiceController() = ServiceController.GetServices()
+                Dim AllServices As ServiceController() = {}
+                Try
+                    AllServices = ServiceController.GetServices()
+                Catch ex As NotImplementedException
+                    ' No service control manager on this platform (Mono): the service counts as not installed.
+                End Try
                 Dim CfdDataServices As List(Of ServiceController) = (From s As ServiceController In AllServices
                                                                  Where s.ServiceName = "CfdDataService"
                                                                  Select s).ToList
