@@ -59,9 +59,8 @@ Namespace Startup
                 frm = frmEditConfig
                 Programm.MyAppSettings.Context = "EditConfig"
             End If
-            '' Set up the onClose and onFormexit handlers
+            '' Set up the onClose handler
             AddHandler frm.Closing, AddressOf OnFormClosing
-            AddHandler frm.Closed, AddressOf OnFormClosed
             Select Case Programm.MyAppSettings.MainFormWindowState
                 Case FormWindowState.Maximized
                     frm.WindowState = FormWindowState.Maximized
@@ -87,8 +86,9 @@ Namespace Startup
                     End If
             End Select
 
-            '' Start Form
-            frm.Show()
+            '' Start Form: as the context's MainForm, Application.Run shows it and ends when it closes. Mono raises
+            '' Shown inside Show(), so a form that closes itself there (Upload) must be shown by the running loop.
+            Me.MainForm = frm
 
         End Sub
         Private Sub OnApplicationExit(ByVal sender As Object, ByVal e As EventArgs)
@@ -104,14 +104,6 @@ Namespace Startup
             ' Only in-memory values change here. They are written to disk in OnApplicationExit.
             Programm.MyAppSettings.MainFormLocation = CType(sender, Form).Location
             Programm.MyAppSettings.MainFormSize = CType(sender, Form).Size
-        End Sub
-        ''' <summary>
-        ''' Handle the Closed event of the form.
-        ''' </summary>
-        Private Sub OnFormClosed(ByVal sender As Object, ByVal e As System.EventArgs)
-            ' Ends Application.Run. That raises ApplicationExit, which saves the values captured
-            ' in OnFormClosing.
-            ExitThread()
         End Sub
         ''' <summary>
         ''' With this handler, UI-thread exceptions are logged and shown, and the application keeps

@@ -26,6 +26,13 @@ Public Class CfdDataServiceController
             Return _CfdDataServiceObject
         End Get
     End Property
+
+    ' In a member of its own, asked only for an installed service: Mono's ServiceController has no StartType.
+    Private ReadOnly Property CfdDataServiceStartMode As ServiceStartMode
+        Get
+            Return Me.CfdDataServiceObject.StartType
+        End Get
+    End Property
 #End Region
 
 #Region "ReadOnly Properties"
@@ -58,7 +65,7 @@ Public Class CfdDataServiceController
     Public ReadOnly Property ServiceStartType As String
         Get
             If IsServiceInstalled Then
-                Return _CfdDataServiceObject.StartType.ToString
+                Return CfdDataServiceStartMode.ToString
             Else
                 Return "Service is not installed."
             End If
@@ -78,7 +85,7 @@ Public Class CfdDataServiceController
     Public Sub StartService()
         RefreshServiceInfo()
         If Me.IsServiceInstalled AndAlso
-                Me.CfdDataServiceObject.StartType <> ServiceStartMode.Disabled AndAlso
+                CfdDataServiceStartMode <> ServiceStartMode.Disabled AndAlso
                 Me.CfdDataServiceObject.Status <> ServiceControllerStatus.Running Then
             Try
                 Me.CfdDataServiceObject.Start()
@@ -91,7 +98,7 @@ Public Class CfdDataServiceController
     Public Sub StopService()
         RefreshServiceInfo()
         If Me.IsServiceInstalled AndAlso
-            Me.CfdDataServiceObject.StartType <> ServiceStartMode.Disabled AndAlso
+            CfdDataServiceStartMode <> ServiceStartMode.Disabled AndAlso
             Me.CfdDataServiceObject.Status <> ServiceControllerStatus.Stopped Then
             Try
                 Me.CfdDataServiceObject.Stop()

@@ -54,6 +54,7 @@ Public Class SoftwareUpdateController
         Dim request = DirectCast(WebRequest.Create(ApplicationConstants.UpdateManifestURL), HttpWebRequest)
         Dim response = DirectCast(request.GetResponse(), HttpWebResponse)
         Dim xmlContent = New StreamReader(response.GetResponseStream()).ReadToEnd()
+        response.Close()
 
         Dim XmlDoc As New XmlDocument
         XmlDoc.LoadXml(xmlContent)
