@@ -15,6 +15,8 @@ Public Class BrokerAndUpdateTests
         Dim Settings As ApplicationSettings = StubSettings("trader@example.test", "TK4Q9ZP2LM")
         Using Api As New ApiController(NewLog(), Settings)
             Dim Account As AccountData = DemoAccount(Api)
+            ' As the seed has it, whichever sync ran before: the download starts at the last one.
+            Account.ApiLastSynchronized = New Date(2000, 1, 1)
             Dim LastSynchronized As Date = Account.ApiLastSynchronized
             Api.DoLogin(Account)
             Assert.False(Api.HasError, Api.ErrorMessage)

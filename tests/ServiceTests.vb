@@ -1,0 +1,107 @@
+Imports CfdDataLoaderSys.AppController
+
+''' <summary>
+''' The service through UploadService's own code, started and stopped the way its host calls it
+''' (mono-service calls OnStart, and OnStop on SIGTERM).
+''' </summary>
+Public Class ServiceTests
+
+    Private Class HostedService
+        Inherits TELLERO.UploadService
+        Public Sub HostStart()
+            OnStart({})
+        End Sub
+        Public Sub HostStop()
+            OnStop()
+        End Sub
+    End Class
+
+    ''' <summary>Registered settings whose API window runs from Start to End.</summary>
+    Private Sub RegisteredSettings(ByVal Start As String, ByVal [End] As String)
+        Dim Settings As ApplicationSettings = StubSettings("trader@example.test", "TK4Q9ZP2LM")
+        Settings.ServiceOperationStart = Start
+        Settings.ServiceOperationEnd = [End]
+        Settings.SaveApplicationSettings()
+    End Sub
+
+    ''' <summary>
+    ''' Renames a file written under a temporary name, as a browser finishes a download. The rename
+    ''' is mv's: Mono's File.Move links and unlinks, which a watcher sees as no rename.
+    ''' </summary>
+    Private Function RenameIntoDownloads(ByVal Written As String) As String
+        Dim Target As String = Path.Combine(Path.GetDirectoryName(Written), Path.GetFileName(Written).Substring(4))
+        Process.Start("mv", $"""{Written}"" ""{Target}""").WaitForExit()
+        Return Target
+    End Function
+
+    ''' <summary>How many times the service's API sync has imported into the backend.</summary>
+    Private Function ApiImports() As Integer
+        Return BackendData()("uploads").Count(Function(u) CStr(u("FileName")) = "SERVICE/IG-API")
+    End Function
+
+    Private Function WaitUntilGone(ByVal FullPath As String) As Boolean
+        For Attempt As Integer = 1 To 150
+            If Not File.Exists(FullPath) Then Return True
+            Threading.Thread.Sleep(200)
+        Next
+        Return False
+    End Function
+
+    <Fact>
+    Public Sub RenamedExportsAreUploadedAndTheApiAccountsSynced()
+        RegisteredSettings("00:00:00", "23:59:59")
+        Dim Pending As String = WriteTransactionExport("TransactionHistory-XYZ99-pending.csv", "S1")
+        Dim ImportsBefore As Integer = ApiImports()
+        Dim Service As New HostedService
+        Service.HostStart()
+        Try
+            Assert.False(File.Exists(Pending))
+            Assert.Equal(ImportsBefore + 1, ApiImports())
+
+            Dim Transactions As String = RenameIntoDownloads(WriteTransactionExport("tmp_TransactionHistory-XYZ99-renamed.csv", "S2", "S3"))
+            Dim Prepared As String = RenameIntoDownloads(WriteChartExport("tmp_TradingView_IG_US500_5.csv", 2))
+            Dim Mapped As String = RenameIntoDownloads(WriteChartExport("tmp_IG_US500_5.csv", 3))
+            Dim Unmapped As String = RenameIntoDownloads(WriteChartExport("tmp_IG_DAX_5.csv", 3))
+            Assert.True(WaitUntilGone(Transactions))
+            Assert.True(WaitUntilGone(Prepared))
+            Assert.True(WaitUntilGone(Mapped))
+            Threading.Thread.Sleep(1000)
+            Assert.True(File.Exists(Unmapped))
+            Dim Data = BackendData()
+            Assert.Equal(3, Data("transactions").Count(Function(t) CStr(t("Account")) = "XYZ99" AndAlso CStr(t("Reference")).StartsWith("S")))
+            Assert.NotEmpty(Data("chartdata"))
+        Finally
+            Service.HostStop()
+        End Try
+        Dim Log As String = File.ReadAllText(Directory.GetFiles(New ApplicationPfade().ServiceAppLogPath).Max)
+        Assert.Contains("No mapping for IG_DAX_5 found.", Log)
+        Assert.Contains("SERVICE STOP", Log)
+    End Sub
+
+    <Fact>
+    Public Sub OutsideItsWindowTheApiSyncOnlyLogs()
+        RegisteredSettings("00:00:00", "00:00:00")
+        Dim ImportsBefore As Integer = ApiImports()
+        Dim Service As New HostedService
+        Service.HostStart()
+        Service.HostStop()
+        Assert.Equal(ImportsBefore, ApiImports())
+        Assert.Contains("No Activity outside of operational timespann.", File.ReadAllText(Directory.GetFiles(New ApplicationPfade().ServiceAppLogPath).Max))
+    End Sub
+
+    <Fact>
+    Public Sub UnregisteredServiceSetsUpNoWatchers()
+        StubSettings()
+        Dim Pending As String = WriteTransactionExport("TransactionHistory-XYZ99-waiting.csv", "W1")
+        Dim Service As New HostedService
+        Service.HostStart()
+        Assert.False(Service.MyTransactions_FSW.EnableRaisingEvents)
+        Assert.True(File.Exists(Pending))
+        File.Delete(Pending)
+        ' The service has asked its host to stop it; under Mono that has run OnStop already.
+        Dim Log As String = File.ReadAllText(Directory.GetFiles(New ApplicationPfade().ServiceAppLogPath).Max)
+        Assert.Contains("Registration is not completed yet. Service Start not possible.", Log)
+        Assert.Contains("SERVICE STOP", Log)
+    End Sub
+
+End Class
