@@ -1,6 +1,6 @@
 # Starts the stand-ins of stubs/ on this machine and points the programs' settings at them.
 # Source it from bash:  source stubs/start.sh [RUNDIR]   (RUNDIR defaults to .stubrun; it gets a
-# fresh copy of the seed data, the stand-ins' logs and the mails they receive). stop_stubs ends them.
+# fresh copy of the seed data and manifests, the stand-ins' logs and the mails they receive). stop_stubs ends them.
 CFD_STUBS="$(cd "$(dirname "${BASH_SOURCE[0]}")" && pwd)"
 CFD_STUB_RUN="$(mkdir -p "${1:-.stubrun}" && cd "${1:-.stubrun}" && pwd)"
 export CFD_SQL_DATA="$CFD_STUB_RUN/sqlserver-data.json"
@@ -17,9 +17,11 @@ if [ ! -f "$CFD_SMTP_CERT" ] || [ ! -f "$CFD_SMTP_KEY" ]; then
   update-ca-certificates > /dev/null 2>&1
 fi
 cp "$CFD_STUBS/sqlserver-seed.json" "$CFD_SQL_DATA"
+# The manifests served are a copy in RUNDIR/update: copying next/DeploymentManifest.xml over it announces a newer version.
+rm -rf "$CFD_STUB_RUN/update" && cp -r "$CFD_STUBS/update" "$CFD_STUB_RUN/update"
 /usr/bin/python3 "$CFD_STUBS/sqlserver.py" "$CFD_SQL_DATA" 14330 > "$CFD_STUB_RUN/sqlserver.log" 2>&1 &
 CFD_STUB_PIDS="$!"
-/usr/bin/python3 "$CFD_STUBS/httpserver.py" "$CFD_STUBS/broker-seed.json" "$CFD_STUBS/update" 18080 > "$CFD_STUB_RUN/httpserver.log" 2>&1 &
+/usr/bin/python3 "$CFD_STUBS/httpserver.py" "$CFD_STUBS/broker-seed.json" "$CFD_STUB_RUN/update" 18080 > "$CFD_STUB_RUN/httpserver.log" 2>&1 &
 CFD_STUB_PIDS="$CFD_STUB_PIDS $!"
 /usr/bin/python3 "$CFD_STUBS/ftpserver.py" "$CFD_STUBS/../bin" "$CFD_UPDATE_FTP_USER" "$CFD_UPDATE_FTP_PASSWORD" 18021 > "$CFD_STUB_RUN/ftpserver.log" 2>&1 &
 CFD_STUB_PIDS="$CFD_STUB_PIDS $!"
