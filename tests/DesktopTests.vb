@@ -16,7 +16,7 @@ Public Class DesktopTests
     Private Function RunDesktop(ByVal Mode As String, ByVal StartFile As String, Optional ByVal Work As Action(Of Form) = Nothing, Optional ByVal ClosesByItself As Boolean = False) As Form
         Programm.MyAppPathObject = New ApplicationPfade
         Programm.MyStartupParams = New ApplicationStartupParams({"CfdDataLoader.exe", "DESKTOP", Mode, StartFile})
-        Programm.MyAppLog = NewLog()
+        Programm.MyAppLog = New ApplicationTraceListener(Programm.MyAppPathObject.UserAppSessionLogFilename, "CfdDataLoaderLog")
         Programm.MySoftwareUpdate = New SoftwareUpdateController(Programm.MyAppPathObject, Programm.MyAppLog)
         Programm.MySoftwareUpdate.CheckUpdateReqired()
         Dim Shown As Form = Nothing
@@ -91,6 +91,43 @@ Public Class DesktopTests
         Saved.Context = "PriceDownload"
         Assert.Equal(New Point(210, 220), Saved.MainFormLocation)
         Assert.Equal(New Size(900, 700), Saved.MainFormSize)
+    End Sub
+
+    <Fact>
+    Public Sub ServiceScheduleIsCheckedThenSaved()
+        StubSettings()
+        RunDesktop("EditConfig", "", Sub(Form)
+                                         Ctl(Of TabControl)(Form, "tbMain").SelectedIndex = 1
+                                         Ctl(Of TextBox)(Form, "txtIntervall").Text = "400"
+                                         Assert.False(Form.ValidateChildren())
+                                         Ctl(Of TextBox)(Form, "txtIntervall").Text = "45"
+                                         Ctl(Of TextBox)(Form, "txtOperationalFrom").Text = "23:30:00"
+                                         Assert.False(Form.ValidateChildren())
+                                         Ctl(Of TextBox)(Form, "txtOperationalFrom").Text = "07:15:00"
+                                         Assert.True(Form.ValidateChildren())
+                                     End Sub)
+        Dim Saved As New ApplicationSettings(NewLog(), New ApplicationPfade)
+        Assert.Equal(45, Saved.ServiceOperationIntervall)
+        Assert.Equal("07:15:00", Saved.ServiceOperationStart)
+        Assert.Equal("23:00:00", Saved.ServiceOperationEnd)
+    End Sub
+
+    <Fact>
+    Public Sub LogTabShowsTheApplicationLog()
+        StubSettings()
+        RunDesktop("EditConfig", "", Sub(Form)
+                                         Ctl(Of TabControl)(Form, "tbMain").SelectedIndex = 2
+                                         Ctl(Of RadioButton)(Form, "rbShowApplicationLog").Checked = True
+                                         Assert.Contains("(StartUp) : External IP-Address: 127.0.0.1", Ctl(Of RichTextBox)(Form, "rtbLogContent").Text)
+                                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ServiceSimImportsTheApiAccounts()
+        StubSettings("trader@example.test", "TK4Q9ZP2LM")
+        Dim ImportsBefore As Integer = ApiImports()
+        RunDesktop("ApiTesting", "", Sub(Form) Ctl(Of Button)(Form, "btnService").PerformClick())
+        Assert.Equal(ImportsBefore + 1, ApiImports())
     End Sub
 
     <Fact>

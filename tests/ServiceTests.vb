@@ -34,11 +34,6 @@ Public Class ServiceTests
         Return Target
     End Function
 
-    ''' <summary>How many times the service's API sync has imported into the backend.</summary>
-    Private Function ApiImports() As Integer
-        Return BackendData()("uploads").Count(Function(u) CStr(u("FileName")) = "SERVICE/IG-API")
-    End Function
-
     Private Function WaitUntilGone(ByVal FullPath As String) As Boolean
         For Attempt As Integer = 1 To 150
             If Not File.Exists(FullPath) Then Return True

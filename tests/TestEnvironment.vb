@@ -51,6 +51,11 @@ Public Module TestEnvironment
         Return JObject.Parse(File.ReadAllText(Environment.GetEnvironmentVariable("CFD_SQL_DATA")))
     End Function
 
+    ''' <summary>How many API syncs (the service's, or its simulation) have imported into the backend.</summary>
+    Public Function ApiImports() As Integer
+        Return BackendData()("uploads").Count(Function(u) CStr(u("FileName")) = "SERVICE/IG-API")
+    End Function
+
     ''' <summary>A broker transaction export with one line for each reference, in the downloads folder.</summary>
     Public Function WriteTransactionExport(ByVal FileName As String, ParamArray References() As String) As String
         Dim FullPath As String = Path.Combine(New ApplicationPfade().TransactionsDownloadPath, FileName)
