@@ -68,7 +68,7 @@ Public Class ServiceTests
         Finally
             Service.HostStop()
         End Try
-        Dim Log As String = File.ReadAllText(Directory.GetFiles(New ApplicationPfade().ServiceAppLogPath).Max)
+        Dim Log As String = File.ReadAllText(Service.MyAppPathObject.ServiceAppSessionLogFilename)
         Assert.Contains("No mapping for IG_DAX_5 found.", Log)
         Assert.Contains("SERVICE STOP", Log)
     End Sub
@@ -81,7 +81,7 @@ Public Class ServiceTests
         Service.HostStart()
         Service.HostStop()
         Assert.Equal(ImportsBefore, ApiImports())
-        Assert.Contains("No Activity outside of operational timespann.", File.ReadAllText(Directory.GetFiles(New ApplicationPfade().ServiceAppLogPath).Max))
+        Assert.Contains("No Activity outside of operational timespann.", File.ReadAllText(Service.MyAppPathObject.ServiceAppSessionLogFilename))
     End Sub
 
     <Fact>
@@ -94,7 +94,7 @@ Public Class ServiceTests
         Assert.True(File.Exists(Pending))
         File.Delete(Pending)
         ' The service has asked its host to stop it; under Mono that has run OnStop already.
-        Dim Log As String = File.ReadAllText(Directory.GetFiles(New ApplicationPfade().ServiceAppLogPath).Max)
+        Dim Log As String = File.ReadAllText(Service.MyAppPathObject.ServiceAppSessionLogFilename)
         Assert.Contains("Registration is not completed yet. Service Start not possible.", Log)
         Assert.Contains("SERVICE STOP", Log)
     End Sub
