@@ -67,6 +67,75 @@ Public Class ApplicationSettingsTests
     End Sub
 
     <Fact>
+    Public Sub Version15FileIsMigratedKeepingItsValuesAndAddingTheLaterEntries()
+        DeleteSettingsFile()
+        Dim Paths As New ApplicationPfade
+        Dim Email As String = New EncryptionServices(Key).EncryptData("trader@example.test")
+        Dim Doc = <?xml version="1.0" encoding="UTF-8" standalone="yes"?>
+                  <Document Version="1.5">
+                      <ApplicationSettings>
+                          <Setting Context="Global" Name="Sound" Value="OFF" Type="String"/>
+                      </ApplicationSettings>
+                      <LogSettings>
+                          <Setting Context="Global" Name="LogRetentionDays" Value="12" Type="Integer"/>
+                      </LogSettings>
+                      <FormSettings>
+                          <Setting Context="EditConfig" Name="MainFormLocation" Value="35,25" Type="Point"/>
+                          <Setting Context="EditConfig" Name="MainFormWindowState" Value="Normal" Type="FormWindowState"/>
+                          <Setting Context="EditConfig" Name="MainFormSize" Value="880,640" Type="Size"/>
+                      </FormSettings>
+                      <DatabaseSettings>
+                          <Setting Context="Global" Name="UserEmailAddress" Value=<%= Email %> Type="String"/>
+                          <Setting Context="Global" Name="AuthenticationToken" Value=<%= Email %> Type="String"/>
+                          <Setting Context="Global" Name="RegistrationStatus" Value=<%= Email %> Type="String"/>
+                      </DatabaseSettings>
+                  </Document>
+        Doc.Save(Paths.UserAppSettingsFilename)
+        Dim Log As ApplicationTraceListener = NewLog()
+
+        Dim Settings As New ApplicationSettings(Log, Paths)
+
+        Assert.Equal("1.8", XDocument.Load(Paths.UserAppSettingsFilename).Root.Attribute("Version").Value)
+        Assert.Contains("Settings Version 1.5 successfully migrated to current version.", ReadLog(Log))
+        Assert.Equal(12, Settings.LogRetentionDays)
+        Assert.False(Settings.SoundsEnabled)
+        Assert.Equal(Email, Settings.RegistrationStatus)
+        Assert.Equal("LOCAL", Settings.DataProvider)
+        Assert.Equal("23:00:00", Settings.ServiceOperationEnd)
+        Assert.Equal(20, Settings.DbConnectionTimeout)
+        Settings.Context = "EditConfig"
+        Assert.Equal(New Point(35, 25), Settings.MainFormLocation)
+        Assert.Equal(New Size(880, 640), Settings.MainFormSize)
+        Settings.Context = "PriceDownload"
+        Assert.Equal(New Size(1150, 900), Settings.MainFormSize)
+    End Sub
+
+    <Fact>
+    Public Sub FlatVersion14FileIsMigratedOntoTheFirstStartDefaults()
+        DeleteSettingsFile()
+        Dim Paths As New ApplicationPfade
+        Dim Doc = <?xml version="1.0" encoding="UTF-8" standalone="yes"?>
+                  <Document Version="1.4">
+                      <Setting Context="Global" Name="MainFormLocation" Value="35,25" Type="Point"/>
+                      <Setting Context="Global" Name="MainFormWindowState" Value="Normal" Type="FormWindowState"/>
+                      <Setting Context="Global" Name="MainFormSize" Value="880,640" Type="Size"/>
+                      <Setting Context="Global" Name="LogRetentionDays" Value="12" Type="Integer"/>
+                  </Document>
+        Doc.Save(Paths.UserAppSettingsFilename)
+
+        Dim Migrated As New ApplicationSettings(NewLog(), Paths)
+
+        Dim Reloaded As New ApplicationSettings(NewLog(), Paths)
+        Assert.Equal("1.8", XDocument.Load(Paths.UserAppSettingsFilename).Root.Attribute("Version").Value)
+        Assert.Equal(12, Reloaded.LogRetentionDays)
+        Assert.True(Reloaded.SoundsEnabled)
+        Assert.Equal("Unregistered", New EncryptionServices(Key).DecryptData(Reloaded.RegistrationStatus))
+        Assert.Equal("LOCAL", Reloaded.DataProvider)
+        Reloaded.Context = "EditConfig"
+        Assert.Equal(New Size(1200, 900), Reloaded.MainFormSize)
+    End Sub
+
+    <Fact>
     Public Sub WindowOfAFormContextSurvivesSaveAndReload()
         DeleteSettingsFile()
         Dim Paths As New ApplicationPfade

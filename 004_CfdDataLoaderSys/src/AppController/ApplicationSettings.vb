@@ -1516,14 +1516,17 @@ Public Class ApplicationSettings
 
 #Region "Version 1.5"
 
-            ' 1.5 files may lack the PriceDownload window entry; MigrateSettingsVersion15 adds it
-            ' after loading.
+            ' 1.5 files lack the entries that came later. They start from the first-start defaults,
+            ' the file's values replace them, MigrateSettingsVersion15 adds a missing PriceDownload
+            ' window entry and MigrateSettingsVersion16 the provider and service-window values.
             Case "1.5"
 
                 'Lade Daten der Version 1.5 
                 '/ Verschiebe in Version 1.6
+                FillDefaultFormSetting()
                 LoadSettingsVersion15(doc)
                 MigrateSettingsVersion15(doc)
+                MigrateSettingsVersion16(doc)
 
                 'Gib Information aus, dass gemigrated wurde.
                 SaveApplicationSettings()
@@ -1536,12 +1539,13 @@ Public Class ApplicationSettings
                 #Region "Version 1.4"
             ' Versions 1.4 and older keep all values as flat Setting elements without groups. They
             ' are applied straight to the current window and log fields, not to the per-context
-            ' list.
+            ' list. Everything else they lack keeps the first-start defaults.
             Case "1.4"
 
                 'Old Version - Migration-Step auf v1.5
                 'Lade Daten der Version 1.4 
                 '/ Verschiebe in Version 1.5
+                FillDefaultFormSetting()
                 LoadSettingsVersion14(doc)
 
                 'Gib Information aus, dass gemigrated wurde.
@@ -1557,6 +1561,7 @@ Public Class ApplicationSettings
                 'Old Version - Migration-Step auf v1.5
                 'Lade Daten der Version 1.3 
                 '/ Verschiebe in Version 1.4
+                FillDefaultFormSetting()
                 LoadSettingsVersion13(doc)
 
                 'Gib Information aus, dass gemigrated wurde.
@@ -1572,6 +1577,7 @@ Public Class ApplicationSettings
                 'Old Version - Migration-Step auf v1.5
                 'Lade Daten der Version 1.2 
                 '/ Verschiebe in Version 1.3
+                FillDefaultFormSetting()
                 LoadSettingsVersion12(doc)
 
                 'Gib Information aus, dass gemigrated wurde.
@@ -1589,6 +1595,7 @@ Public Class ApplicationSettings
                 'Old Version - Migration-Step auf v1.5
                 'Lade Daten der Version 1.1 
                 '/ Verschiebe in Version 1.2
+                FillDefaultFormSetting()
                 LoadSettingsVersion11(doc)
 
                 'Gib Information aus, dass gemigrated wurde.
@@ -1605,6 +1612,7 @@ Public Class ApplicationSettings
                 'Lade Daten der Version 1.0 
                 '/ Verschiebe in Version 1.1
 
+                FillDefaultFormSetting()
                 LoadSettingsVersion10(doc)
 
                 'Gib Information aus, dass gemigrated wurde.
