@@ -1518,7 +1518,8 @@ Public Class ApplicationSettings
 
             ' 1.5 files lack the entries that came later. They start from the first-start defaults,
             ' the file's values replace them, MigrateSettingsVersion15 adds a missing PriceDownload
-            ' window entry and MigrateSettingsVersion16 the provider and service-window values.
+            ' window entry and MigrateSettingsVersion16 sets the provider, service-window and
+            ' connection values as it does for a 1.6 file.
             Case "1.5"
 
                 'Lade Daten der Version 1.5 
