@@ -73,6 +73,15 @@ Public Class ServiceTests
         Assert.Contains("SERVICE STOP", Log)
     End Sub
 
+    ''' <summary>The watcher handlers run on their own threads and write to the one service log at once.</summary>
+    <Fact>
+    Public Sub LinesLoggedAtOnceByTheHandlersAreAllKept()
+        Using Log As ApplicationTraceListener = NewLog()
+            Threading.Tasks.Parallel.For(0, 2000, Sub(Line) Log.WriteLine($"at once {Line}", "FSW_Renamed"))
+            Assert.Equal(2000, ReadLog(Log).Split(CChar(vbLf)).Count(Function(Entry) Entry.Contains("(FSW_Renamed) : at once ")))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub OutsideItsWindowTheApiSyncOnlyLogs()
         RegisteredSettings("00:00:00", "00:00:00")

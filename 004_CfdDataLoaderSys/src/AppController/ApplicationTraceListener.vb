@@ -34,8 +34,11 @@ Public Class ApplicationTraceListener
     End Sub
 
     Public Overloads Overrides Sub WriteLine(ByVal msg As String, ByVal methodInfo As String)
-        MyBase.WriteLine(formatedLogEntry(msg, methodInfo))
-        MyBase.Flush()
+        ' The service's watcher handlers log from their own threads at the same time.
+        SyncLock Me
+            MyBase.WriteLine(formatedLogEntry(msg, methodInfo))
+            MyBase.Flush()
+        End SyncLock
     End Sub
 
     Public Sub WriteApplicationStart()
