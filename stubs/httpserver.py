@@ -104,7 +104,8 @@ class Handler(BaseHTTPRequestHandler):
                 SESSIONS[tokens] = account
                 return self.answer(200, {
                     "currentAccountId": account["accountId"], "currencyIsoCode": account["currency"], "clientId": account["clientId"],
-                    "accounts": [{"accountId": account["accountId"], "accountName": account["accountName"], "preferred": True}],
+                    "accounts": [{"accountId": account["accountId"], "accountName": account["accountName"], "preferred": True}]
+                                + [dict(other, preferred=False) for other in account.get("otherAccounts", [])],
                     "accountInfo": account["accountInfo"]}, {"CST": tokens[0], "X-SECURITY-TOKEN": tokens[1]})
         self.answer(401, {"errorCode": "error.security.invalid-details"})
 

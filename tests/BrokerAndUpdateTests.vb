@@ -10,37 +10,45 @@ Public Class BrokerAndUpdateTests
         Return Api.Accounts.Single(Function(a) a.AccountName = "ABC12")
     End Function
 
+    ''' <summary>The sync under a culture whose long time pattern is H.mm.ss; the broker's client holds a second account.</summary>
     <Fact>
     Public Sub ServiceSyncPutsEveryDownloadedTransactionIntoTheAccount()
         Dim Settings As ApplicationSettings = StubSettings("trader@example.test", "TK4Q9ZP2LM")
-        Using Api As New ApiController(NewLog(), Settings)
-            Dim Account As AccountData = DemoAccount(Api)
-            ' As the seed has it, whichever sync ran before: the download starts at the last one.
-            Account.ApiLastSynchronized = New Date(2000, 1, 1)
-            Dim LastSynchronized As Date = Account.ApiLastSynchronized
-            Api.DoLogin(Account)
-            Assert.False(Api.HasError, Api.ErrorMessage)
-            Api.DonwloadTransactions(Account)
-            Assert.False(Api.HasError, Api.ErrorMessage)
-            Assert.Equal(2, Api.TotalPages)
-            Assert.Equal(60, Api.IG_Transactions.Count)
-            Using Import As New ImportAndUploadData(Api, NewLog(), Settings)
-                Import.DoImportApiData()
-                Assert.False(Import.HasError)
+        Dim Culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fi-FI")
+        Try
+            Using Api As New ApiController(NewLog(), Settings)
+                Dim Account As AccountData = DemoAccount(Api)
+                ' As the seed has it, whichever sync ran before: the download starts at the last one.
+                Account.ApiLastSynchronized = New Date(2000, 1, 1)
+                Dim LastSynchronized As Date = Account.ApiLastSynchronized
+                Api.DoLogin(Account)
+                Assert.False(Api.HasError, Api.ErrorMessage)
+                Api.DonwloadTransactions(Account)
+                Assert.False(Api.HasError, Api.ErrorMessage)
+                Assert.Equal(2, Api.TotalPages)
+                Assert.Equal(60, Api.IG_Transactions.Count)
+                Using Import As New ImportAndUploadData(Api, NewLog(), Settings)
+                    Import.DoImportApiData()
+                    Assert.False(Import.HasError)
+                End Using
+                Api.DoLogout()
+                Assert.True(DemoAccount(Api).ApiLastSynchronized > LastSynchronized)
             End Using
-            Api.DoLogout()
-            Assert.True(DemoAccount(Api).ApiLastSynchronized > LastSynchronized)
-        End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Culture
+        End Try
         Dim Imported = From t In BackendData()("transactions") Where CStr(t("Account")) = "ABC12" AndAlso CStr(t("Reference")).StartsWith("ABC12-")
         Assert.Equal(60, Imported.Count)
     End Sub
 
+    ''' <summary>The wrong password holds a quote and a backslash, which reach the broker as part of it.</summary>
     <Fact>
     Public Sub WrongApiPasswordEndsInAnErrorOfTheBroker()
         Dim Settings As ApplicationSettings = StubSettings("trader@example.test", "TK4Q9ZP2LM")
         Using Api As New ApiController(NewLog(), Settings)
             Dim Account As AccountData = DemoAccount(Api)
-            Account.ApiPassword = New EncryptionServices(Key).EncryptData("not-the-password")
+            Account.ApiPassword = New EncryptionServices(Key).EncryptData("not-the-""pass\word")
             Api.DoLogin(Account)
             Assert.True(Api.HasError)
             Assert.Contains("401", Api.ErrorMessage)
@@ -78,14 +86,10 @@ Public Class BrokerAndUpdateTests
         Assert.False(Update.IsUpdateRequired)
         Assert.Equal("2.0.9.3", Update.AvailableVersion)
 
-        Dim Current As String = Environment.GetEnvironmentVariable("CFD_UPDATE_MANIFEST_URL")
-        Environment.SetEnvironmentVariable("CFD_UPDATE_MANIFEST_URL", Current.Replace("/DeploymentManifest.xml", "/next/DeploymentManifest.xml"))
-        Try
-            Update = New SoftwareUpdateController(Paths, NewLog())
-            Update.CheckUpdateReqired()
-        Finally
-            Environment.SetEnvironmentVariable("CFD_UPDATE_MANIFEST_URL", Current)
-        End Try
+        AnnounceNewerVersion(Sub()
+                                 Update = New SoftwareUpdateController(Paths, NewLog())
+                                 Update.CheckUpdateReqired()
+                             End Sub)
         Assert.True(Update.IsUpdateRequired)
         Assert.Equal("2.1.0.0", Update.AvailableVersion)
         Assert.Contains("CfdDataLoaderSys.dll", Update.FilesToDownload)

@@ -46,6 +46,17 @@ Public Module TestEnvironment
         Return Settings
     End Function
 
+    ''' <summary>Runs Work while the update stand-in announces a newer version.</summary>
+    Public Sub AnnounceNewerVersion(ByVal Work As Action)
+        Dim Current As String = Environment.GetEnvironmentVariable("CFD_UPDATE_MANIFEST_URL")
+        Environment.SetEnvironmentVariable("CFD_UPDATE_MANIFEST_URL", Current.Replace("/DeploymentManifest.xml", "/next/DeploymentManifest.xml"))
+        Try
+            Work()
+        Finally
+            Environment.SetEnvironmentVariable("CFD_UPDATE_MANIFEST_URL", Current)
+        End Try
+    End Sub
+
     ''' <summary>What the backend stand-in holds now (its data file).</summary>
     Public Function BackendData() As JObject
         Return JObject.Parse(File.ReadAllText(Environment.GetEnvironmentVariable("CFD_SQL_DATA")))

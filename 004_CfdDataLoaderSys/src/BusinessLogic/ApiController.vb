@@ -235,6 +235,7 @@ Namespace BusinessLogic
                 Exit Sub
             End If
 
+            Dim httpResponse As HttpWebResponse = Nothing
             Try
                 ' The account is stored before the request is sent. Later calls then use this
                 ' account's key and base URL, even if the login fails.
@@ -248,7 +249,7 @@ Namespace BusinessLogic
                 httpRequest.Headers.Add("Version", "2")
                 httpRequest.Headers.Add("X-IG-API-KEY", _CurrentAccount.ApiKey)
 
-                Dim requestBody As String = "{""identifier"":""" & _CurrentAccount.ApiUser & """, ""password"":""" & _es.DecryptData(_CurrentAccount.ApiPassword) & """}"
+                Dim requestBody As String = New JObject(New JProperty("identifier", _CurrentAccount.ApiUser), New JProperty("password", _es.DecryptData(_CurrentAccount.ApiPassword))).ToString(Formatting.None)
                 Dim bytes() As Byte = System.Text.Encoding.UTF8.GetBytes(requestBody)
                 httpRequest.ContentLength = bytes.Length
 
@@ -256,7 +257,7 @@ Namespace BusinessLogic
                 stream.Write(bytes, 0, bytes.Length)
                 stream.Close()
 
-                Dim httpResponse As HttpWebResponse = httpRequest.GetResponse
+                httpResponse = httpRequest.GetResponse
                 ' The CST and X-SECURITY-TOKEN headers identify the session. Logout, prices and
                 ' history all send them back, so those calls only work after a successful login.
                 _CST = httpResponse.Headers("CST").ToString
@@ -273,15 +274,13 @@ Namespace BusinessLogic
                 Dim currencyIsoCode As String = values("currencyIsoCode").ToString()
                 Dim clientId As String = values("clientId").ToString()
                 Dim accounts As String = values("accounts").ToString()
-                ' Removing the brackets turns the one-element accounts array into a plain object,
-                ' so it can be read as a dictionary. This relies on the response listing exactly
-                ' one account and on no value containing a bracket.
-                Dim accountValues As Dictionary(Of String, Object) = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(accounts.Replace("[", "").Replace("]", "").Replace(vbNewLine, ""))
+                ' The client may hold several accounts; the session's current one is read.
+                Dim accountValues As JObject = JArray.Parse(accounts).Children(Of JObject).First(Function(a) a("accountId").ToString() = currentAccountId)
                 Dim accountName As String = accountValues("accountName").ToString()
 
                 Dim accountInfo As String = values("accountInfo").ToString()
-                ' The same bracket stripping is applied to accountInfo. Reassigning values drops
-                ' the session-level keys, so they must all be read above this line.
+                ' accountInfo is one object; brackets are stripped from it as well. Reassigning
+                ' values drops the session-level keys, so they must all be read above this line.
                 values = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(accountInfo.Replace("[", "").Replace("]", "").Replace(vbNewLine, ""))
                 Dim accountBalance As String = values("balance").ToString()
                 Dim accountDeposit As String = values("deposit").ToString()
@@ -309,6 +308,9 @@ Namespace BusinessLogic
                 _LoginStatus = ex.Message
                 _ErrorMessage = ex.Message
                 _HasError = True
+            Finally
+                ' A response that could not be read to the end is released as well.
+                If httpResponse IsNot Nothing Then httpResponse.Close()
             End Try
         End Sub
 
@@ -503,13 +505,12 @@ Namespace BusinessLogic
         End Sub
 
         ''' <summary>
-        ''' The date part is fixed as yyyy-MM-dd, but ToLongTimeString follows the current culture's
-        ''' long time pattern. 14:05:09 gives "yyyy-MM-ddT14:05:09" only where that pattern is
-        ''' HH:mm:ss.
+        ''' The date and time parts are fixed as yyyy-MM-dd and HH:mm:ss under every culture, so
+        ''' 14:05:09 gives "yyyy-MM-ddT14:05:09".
         ''' </summary>
         Function ConvertSqlDatetimeToIgDatetime(SqlDatetime As DateTime) As String
-            Dim DateString As String = SqlDatetime.ToString("yyyy-MM-dd")
-            Dim TimeString As String = SqlDatetime.ToLongTimeString
+            Dim DateString As String = SqlDatetime.ToString("yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture)
+            Dim TimeString As String = SqlDatetime.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
             Return String.Format("{0}T{1}", DateString, TimeString)
         End Function
 
@@ -521,6 +522,7 @@ Namespace BusinessLogic
         Protected Overridable Sub Dispose(disposing As Boolean)
             If Not Me.disposedValue Then
                 If disposing Then
+                    If _httpResponse IsNot Nothing Then _httpResponse.Close()
                 End If
 
             End If

@@ -168,6 +168,7 @@ Namespace BusinessLogic
                 ' Dispose SqlConnection
                 _SqlConnection.Dispose()
                 _SqlConnection = Nothing
+                _isConnected = False
 
             End If
 
@@ -406,17 +407,19 @@ Namespace BusinessLogic
 
             MyCommand.Connection = Me.SqlConnection
 
-            ' Execute command on SQL-Server
+            ' Execute command on SQL-Server; CallFailed tells of this call alone.
+            Dim CallFailed As Boolean = False
             Try
                 MyCommand.ExecuteNonQuery()
             Catch ex As Exception
+                CallFailed = True
                 _HasError = True
                 _ErrorMessage = ex.Message
                 _MyAppLog.WriteLine(String.Format("Failed to evaluate AuthenticationToken. {0}", ex.Message), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
             End Try
 
             ' Retrieve value of output parameter.
-            If Not _HasError Then
+            If Not CallFailed Then
                 _AuthenticationToken = CStr(MyCommand.Parameters(1).Value)
             Else
                 _AuthenticationToken = ""
@@ -869,7 +872,7 @@ Namespace BusinessLogic
         ''' <param name="EmailAddress">The user's id.</param>
         ''' <param name="Token">The user's current AuthenticationToken.</param>
         ''' <param name="AccountName">The Account Name.</param>
-        ''' <returns>0=Account Lock, 1=Account Unlocked.</returns>
+        ''' <returns>0=Account Unlocked, 1=Account Locked, -1=Lock Status unknown.</returns>
         ''' <remarks></remarks>
         Public Function GetAccountLock(ByVal EmailAddress As String, ByVal Token As String, ByVal AccountName As String) As Integer
 
@@ -920,14 +923,14 @@ Namespace BusinessLogic
             ' Execute command on SQL-Server
             Try
                 MyCommand.ExecuteNonQuery()
+                ' Retrieve value of output parameter.
+                _IsUpdateLocked = CInt(MyCommand.Parameters(3).Value)
             Catch ex As Exception
+                _IsUpdateLocked = -1
                 _HasError = True
                 _ErrorMessage = ex.Message
                 _MyAppLog.WriteLine(String.Format("Failed to get Account Lock Status on Account. {0}", ex.Message), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
             End Try
-
-            ' Retrieve value of output parameter.
-            _IsUpdateLocked = CInt(MyCommand.Parameters(3).Value)
 
             ' Dispose command object
             MyCommand.Parameters.Clear()
@@ -944,7 +947,7 @@ Namespace BusinessLogic
         ''' <param name="EmailAddress">The user's id.</param>
         ''' <param name="Token">The user's current AuthenticationToken.</param>
         ''' <param name="AccountName">The Account Name.</param>
-        ''' <param name="NewIsUploadLocked">0=Account Lock, 1=Account Unlocked.</param>
+        ''' <param name="NewIsUploadLocked">0=Account Unlocked, 1=Account Locked.</param>
         ''' <param name="NewUploadLockedBy">Name of locking user, null for unlock.</param>
         ''' <remarks></remarks>
         Public Sub UpdateAccountLock(ByVal EmailAddress As String, ByVal Token As String, ByVal AccountName As String, ByVal NewIsUploadLocked As Integer, ByVal NewUploadLockedBy As String)
@@ -1057,17 +1060,19 @@ Namespace BusinessLogic
 
             MyCommand.Connection = Me.SqlConnection
 
-            ' Execute command on SQL-Server
+            ' Execute command on SQL-Server; CallFailed tells of this call alone.
+            Dim CallFailed As Boolean = False
             Try
                 MyCommand.ExecuteNonQuery()
             Catch ex As Exception
+                CallFailed = True
                 _HasError = True
                 _ErrorMessage = ex.Message
                 _MyAppLog.WriteLine(String.Format("Failed to check existance of TradingView-Mapping for {1} Error: {0}", ex.Message, FileName), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
             End Try
 
             ' Retrieve values of output parameters.
-            If Not _HasError Then
+            If Not CallFailed Then
                 If MyCommand.Parameters(1).Value = 1 Then
                     MappingExists = True
                 Else
@@ -1170,17 +1175,19 @@ Namespace BusinessLogic
 
             MyCommand.Connection = Me.SqlConnection
 
-            ' Execute command on SQL-Server
+            ' Execute command on SQL-Server; CallFailed tells of this call alone.
+            Dim CallFailed As Boolean = False
             Try
                 MyCommand.ExecuteNonQuery()
             Catch ex As Exception
+                CallFailed = True
                 _HasError = True
                 _ErrorMessage = ex.Message
                 _MyAppLog.WriteLine(String.Format("Failed to evaluate TradingView-Mapping. {0}", ex.Message), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
             End Try
 
             ' Retrieve values of output parameters.
-            If Not _HasError Then
+            If Not CallFailed Then
                 MappingBo.TradingViewMappingID = CInt(MyCommand.Parameters(1).Value)
                 MappingBo.TradingViewInstrumentName = CStr(MyCommand.Parameters(2).Value)
                 MappingBo.TradingViewStockExchange = CStr(MyCommand.Parameters(3).Value)
@@ -1279,17 +1286,19 @@ Namespace BusinessLogic
 
             MyCommand.Connection = Me.SqlConnection
 
-            ' Execute command on SQL-Server
+            ' Execute command on SQL-Server; CallFailed tells of this call alone.
+            Dim CallFailed As Boolean = False
             Try
                 MyCommand.ExecuteNonQuery()
             Catch ex As Exception
+                CallFailed = True
                 _HasError = True
                 _ErrorMessage = ex.Message
                 _MyAppLog.WriteLine(String.Format("Failed to create TradingView-Mapping. {0}", ex.Message), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
             End Try
 
             ' Retrieve values of output parameters.
-            If _HasError Then
+            If CallFailed Then
                 MappingBo.TradingViewErrorCode = 3
                 MappingBo.TradingViewErrorMessage = _ErrorMessage
             End If

@@ -357,10 +357,10 @@ Namespace BusinessLogic
       End If
 
       ' "TransactionHistory-ABC-2" splits into {"TransactionHistory", "ABC", "2"}, and AccountName
-      ' becomes "ABC". The name needs at least one "-" after the prefix for part (1) to exist.
+      ' becomes "ABC". A name without a "-" after the prefix has no account part and is rejected.
       Dim FileNameParts As String() = Split(Path.GetFileNameWithoutExtension(_FileFullPath), "-")
 
-      If FileNameParts(0) <> "TransactionHistory" Then
+      If FileNameParts(0) <> "TransactionHistory" OrElse FileNameParts.Length < 2 Then
         _ValidationMessage = String.Format("This file is not a IG-TransactionHistroy file: {0}", _FileFullPath)
         _MyAppLog.WriteLine(String.Format("{0}", _ValidationMessage), "ValidateFileName")
         _IsFileValid = False

@@ -130,10 +130,11 @@ Namespace BusinessLogic
                         LockAccount(_EmailAddress, _AuthenticationToken, myFnParse.AccountName, "IMPORT-CSV")
 
                         _NewActivityQueueID = _DbCtrl.GetActivityID(_EmailAddress, _AuthenticationToken, myFnParse.FileFullPath, myFnParse.AccountName, myFnParse.ParsedRowCount)
+                        _HasError = _DbCtrl.HasError
                         Dim myCsvParser As New CsvParser(myFnParse.FileFullPath, myFnParse.AccountName, "", _MyAppLog)
                         myCsvParser.ParseTransactionsIntoDatabase(_NewActivityQueueID)
 
-                        UploadToSqlServer(myCsvParser.InsertStatements)
+                        If HasError = False Then UploadToSqlServer(myCsvParser.InsertStatements)
                         If HasError = False Then
                             _DbCtrl.DoImportDirect(_NewActivityQueueID)
                             _HasError = _DbCtrl.HasError
@@ -153,9 +154,11 @@ Namespace BusinessLogic
                     Else
                         _MyAppLog.WriteLine(String.Format("Upload not possible. UploadLock engaged."), Reflection.MethodBase.GetCurrentMethod.Name.ToString)
                         _HasError = True
+                        Disconnect()
                     End If
                 Else
-                    _MyAppLog.WriteLine(String.Format("Upload not possible. File validation failed"), Reflection.MethodBase.GetCurrentMethod.Name.ToString)
+                    _MyAppLog.WriteLine(String.Format("Upload not possible. SQL-Connection failed"), Reflection.MethodBase.GetCurrentMethod.Name.ToString)
+                    _HasError = True
                 End If
             End If
 
@@ -166,15 +169,18 @@ Namespace BusinessLogic
                 Connect()
                 If _DbCtrl.isConnected Then
                     _NewActivityQueueID = _DbCtrl.GetActivityID(_EmailAddress, _AuthenticationToken, myFnParse.FileFullPath, myFnParse.InstrumentName, myFnParse.ParsedRowCount)
+                    _HasError = _DbCtrl.HasError
 
                     Dim myCsvParser As New CsvParser(myFnParse.FileFullPath, "", myFnParse.InstrumentName, _MyAppLog)
                     myCsvParser.ParseChartDataIntoDatabase(_NewActivityQueueID)
 
-                    UploadToSqlServer(myCsvParser.InsertStatements)
+                    If HasError = False Then UploadToSqlServer(myCsvParser.InsertStatements)
                     If HasError = False Then
                         _DbCtrl.DoImportChartData(_NewActivityQueueID)
                         _HasError = _DbCtrl.HasError
                     End If
+
+                    Disconnect()
 
                     If HasError = False Then
                         _MyAppLog.WriteLine(String.Format("{0} ChartDataRows going to be inserted to database for Instrument {2}.  ActivityQueueID {1}", myCsvParser.InsertStatements.Count, NewActivityQueueID, myFnParse.InstrumentName), Reflection.MethodBase.GetCurrentMethod.Name.ToString)
@@ -184,6 +190,9 @@ Namespace BusinessLogic
                     Else
                         _MyAppLog.WriteLine(String.Format("Upload not possible. File validation failed"), Reflection.MethodBase.GetCurrentMethod.Name.ToString)
                     End If
+                Else
+                    _MyAppLog.WriteLine(String.Format("Upload not possible. SQL-Connection failed"), Reflection.MethodBase.GetCurrentMethod.Name.ToString)
+                    _HasError = True
                 End If
             End If
         End Sub
@@ -199,8 +208,9 @@ Namespace BusinessLogic
                     LockAccount(_EmailAddress, _AuthenticationToken, _MyApiController.CurrentAccount.AccountName, "IMPORT-API")
 
                     _NewActivityQueueID = _DbCtrl.GetActivityID(_EmailAddress, _AuthenticationToken, "SERVICE/IG-API", _MyApiController.CurrentAccount.AccountName, _MyApiController.IG_Transactions.Count)
+                    _HasError = _DbCtrl.HasError
 
-                    UploadTransactions()
+                    If HasError = False Then UploadTransactions()
                     If HasError = False Then
                         _DbCtrl.DoImportDirect(_NewActivityQueueID)
                         _HasError = _DbCtrl.HasError
@@ -217,9 +227,14 @@ Namespace BusinessLogic
                     Else
                         _MyAppLog.WriteLine(String.Format("Upload failed."), "Upload-API")
                     End If
+                Else
+                    _MyAppLog.WriteLine(String.Format("Upload not possible. UploadLock engaged."), "Upload-API")
+                    _HasError = True
+                    Disconnect()
                 End If
             Else
                 _MyAppLog.WriteLine(String.Format("Upload not possible. SQL-Connection failed"), "Upload-API")
+                _HasError = True
             End If
         End Sub
         Public Function CheckExistMapping() As Boolean

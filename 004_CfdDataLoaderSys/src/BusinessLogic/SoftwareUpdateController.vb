@@ -84,10 +84,12 @@ Public Class SoftwareUpdateController
         Dim request = DirectCast(WebRequest.Create(_MyAppPath.FtpUserEntryPointURL & "/" & FileName), FtpWebRequest)
         request.Method = WebRequestMethods.Ftp.DownloadFile
         request.Credentials = New NetworkCredential(_MyAppPath.FtpUserName, _MyAppPath.FtpUserPwd)
+        ' The file is downloaded beside the installed one, which is replaced only once the download is complete.
+        Dim InstalledFile As String = System.IO.Path.Combine(_MyAppPath.InstallationPath, FileName)
         Try
             Using response = DirectCast(request.GetResponse(), FtpWebResponse)
                 Using responseStream = response.GetResponseStream()
-                    Using fs = New System.IO.FileStream(System.IO.Path.Combine(_MyAppPath.InstallationPath, FileName), System.IO.FileMode.Create)
+                    Using fs = New System.IO.FileStream(InstalledFile & ".download", System.IO.FileMode.Create)
                         Dim buffer = New Byte(1024) {}
                         Dim bytesRead As Integer
                         Do
@@ -97,9 +99,11 @@ Public Class SoftwareUpdateController
                     End Using
                 End Using
             End Using
+            File.Copy(InstalledFile & ".download", InstalledFile, True)
         Catch ex As Exception
             _MyAppLog.WriteLine(String.Format("Download failed. {0}", ex.Message), System.Reflection.MethodBase.GetCurrentMethod.Name.ToString)
         End Try
+        File.Delete(InstalledFile & ".download")
     End Sub
 
     Public Sub DeleteTempFiles()

@@ -38,22 +38,22 @@ Public Class Candle
         _SnapshotTime = _helper.Replace("/", "-") 'CDate format for SQL server is 1976-09-20T00:00:00
 
         _helperJ = PriceJson("openPrice")
-        ' A missing or non-numeric bid or ask throws. Decimal.Parse uses the current culture's
-        ' decimal separator.
-        _BidOpen = Decimal.Parse(_helperJ("bid"))
-        _AskOpen = Decimal.Parse(_helperJ("ask"))
+        ' A missing or non-numeric bid or ask throws. The JSON prices have a dot as decimal
+        ' separator under every culture.
+        _BidOpen = Decimal.Parse(_helperJ("bid"), Globalization.CultureInfo.InvariantCulture)
+        _AskOpen = Decimal.Parse(_helperJ("ask"), Globalization.CultureInfo.InvariantCulture)
 
         _helperJ = PriceJson("closePrice")
-        _BidClose = Decimal.Parse(_helperJ("bid"))
-        _AskClose = Decimal.Parse(_helperJ("ask"))
+        _BidClose = Decimal.Parse(_helperJ("bid"), Globalization.CultureInfo.InvariantCulture)
+        _AskClose = Decimal.Parse(_helperJ("ask"), Globalization.CultureInfo.InvariantCulture)
 
         _helperJ = PriceJson("highPrice")
-        _BidHigh = Decimal.Parse(_helperJ("bid"))
-        _AskHigh = Decimal.Parse(_helperJ("ask"))
+        _BidHigh = Decimal.Parse(_helperJ("bid"), Globalization.CultureInfo.InvariantCulture)
+        _AskHigh = Decimal.Parse(_helperJ("ask"), Globalization.CultureInfo.InvariantCulture)
 
         _helperJ = PriceJson("lowPrice")
-        _BidLow = Decimal.Parse(_helperJ("bid"))
-        _AskLow = Decimal.Parse(_helperJ("ask"))
+        _BidLow = Decimal.Parse(_helperJ("bid"), Globalization.CultureInfo.InvariantCulture)
+        _AskLow = Decimal.Parse(_helperJ("ask"), Globalization.CultureInfo.InvariantCulture)
 
     End Sub
 

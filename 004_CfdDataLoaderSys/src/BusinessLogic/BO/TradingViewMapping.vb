@@ -26,7 +26,6 @@ Public Class TradingViewMapping
 
     Public Property TradingViewMappingKey As String
         Get
-            _TradingViewMappingKey = Path.GetFileNameWithoutExtension(_TradingViewInputFileName)
             Return _TradingViewMappingKey
         End Get
         Set(ByVal value As String)
@@ -128,7 +127,7 @@ Public Class TradingViewMapping
 #Region "Constructors"
     Public Sub New(ByVal MappingKey As String)
         _TradingViewInputFileName = MappingKey
-        _TradingViewMappingKey = ""
+        _TradingViewMappingKey = Path.GetFileNameWithoutExtension(MappingKey)
         _TradingViewPreparedFileName = ""
         ClearExchangValues()
         _TradingViewErrorCode = 0
