@@ -78,6 +78,8 @@ Public Class DesktopTests
                        Assert.Equal(0, Ctl(Of DataGridView)(Form, "dgvTransactions").Rows.Count)
                        Assert.StartsWith("This file is not a IG-TransactionHistroy file", Ctl(Of Label)(Form, "lblMessage").Text)
                    End Sub)
+        RunDesktop("View", WriteTransactionExport("TransactionHistory.csv", "V1"),
+                   Sub(Form) Assert.StartsWith("This file is not a IG-TransactionHistroy file", Ctl(Of Label)(Form, "lblMessage").Text))
     End Sub
 
     <Fact>
@@ -99,6 +101,8 @@ Public Class DesktopTests
         RunDesktop("EditConfig", "", Sub(Form)
                                          Ctl(Of TabControl)(Form, "tbMain").SelectedIndex = 1
                                          Ctl(Of TextBox)(Form, "txtIntervall").Text = "400"
+                                         Assert.False(Form.ValidateChildren())
+                                         Ctl(Of TextBox)(Form, "txtIntervall").Text = ""
                                          Assert.False(Form.ValidateChildren())
                                          Ctl(Of TextBox)(Form, "txtIntervall").Text = "45"
                                          Ctl(Of TextBox)(Form, "txtOperationalFrom").Text = "23:30:00"
@@ -122,12 +126,19 @@ Public Class DesktopTests
                                      End Sub)
     End Sub
 
+    ''' <summary>After the sync, the account's history since then is a single page.</summary>
     <Fact>
-    Public Sub ServiceSimImportsTheApiAccounts()
+    Public Sub ServiceSimImportsTheApiAccountsAndTheHistoryReadsItsPages()
         StubSettings("trader@example.test", "TK4Q9ZP2LM")
         Dim ImportsBefore As Integer = ApiImports()
         RunDesktop("ApiTesting", "", Sub(Form) Ctl(Of Button)(Form, "btnService").PerformClick())
         Assert.Equal(ImportsBefore + 1, ApiImports())
+        RunDesktop("ApiTesting", "", Sub(Form)
+                                         Ctl(Of Button)(Form, "btnLogin").PerformClick()
+                                         Ctl(Of Button)(Form, "btnAccountHistory").PerformClick()
+                                         Assert.Contains("page: 1 out of 1 pages", Ctl(Of Label)(Form, "lblAccountHistoryStatus").Text)
+                                         Assert.DoesNotContain("page: 2", Ctl(Of Label)(Form, "lblAccountHistoryStatus").Text)
+                                     End Sub)
     End Sub
 
     <Fact>
@@ -151,6 +162,40 @@ Public Class DesktopTests
         Assert.False(File.Exists(Export))
         Assert.True(File.Exists(Path.Combine(Path.GetDirectoryName(Export), "TradingView_IG_US500_5.csv")))
         Assert.Equal("SPX", CStr(BackendData()("mappings")("IG_US500_5")("IndexName")))
+    End Sub
+
+    ''' <summary>
+    ''' An unknown instrument, in a folder whose name holds the prefix, next to the prepared file of an
+    ''' earlier export: every value is asked for, and the earlier file stays as it is.
+    ''' </summary>
+    <Fact>
+    Public Sub PrepareTVAsksForEveryValueAndKeepsAnEarlierPreparedFile()
+        StubSettings()
+        Dim Folder As String = Directory.CreateDirectory(Path.Combine(New ApplicationPfade().TransactionsDownloadPath, "TradingView exports")).FullName
+        Dim Export As String = Path.Combine(Folder, "FirstRate_YM_5.csv")
+        File.Copy(WriteChartExport("FirstRate_YM_5.csv", 2), Export, True)
+        Dim Prepared As String = Path.Combine(Folder, "TradingView_FirstRate_YM_5.csv")
+        File.WriteAllText(Prepared, "earlier")
+        RunDesktop("PrepareTV", Export, Sub(Form)
+                                            Assert.Equal("This instrument is not yet known. Please enter its values.", Ctl(Of Label)(Form, "lblResult").Text)
+                                            ' The Validated event of each box, as leaving it raises it.
+                                            Dim Leave = Sub(Box As TextBox, Value As String)
+                                                            Box.Text = Value
+                                                            GetType(Control).GetMethod("OnValidated", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Box, {EventArgs.Empty})
+                                                        End Sub
+                                            Leave(Ctl(Of TextBox)(Form, "txtInstrumentName"), "Mini Dow")
+                                            Assert.False(Ctl(Of Button)(Form, "btnPrepare").Enabled)
+                                            Leave(Ctl(Of TextBox)(Form, "txtStockExchange"), "CBOT")
+                                            Leave(Ctl(Of TextBox)(Form, "txtIndexName"), "YM")
+                                            Leave(Ctl(Of TextBox)(Form, "txtRegularTradingStart"), "15:30:00")
+                                            Leave(Ctl(Of TextBox)(Form, "txtRegularTradingEnd"), "22:00:00")
+                                            Assert.True(Ctl(Of Button)(Form, "btnPrepare").Enabled)
+                                            Ctl(Of Button)(Form, "btnPrepare").PerformClick()
+                                            Assert.StartsWith("The file could not be renamed.", Ctl(Of Label)(Form, "lblResult").Text)
+                                        End Sub)
+        Assert.True(File.Exists(Export))
+        Assert.Equal("earlier", File.ReadAllText(Prepared))
+        Assert.Equal("YM", CStr(BackendData()("mappings")("FirstRate_YM_5")("IndexName")))
     End Sub
 
     <Fact>

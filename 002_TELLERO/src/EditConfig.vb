@@ -379,11 +379,11 @@ Public Class EditConfig
         Try
             Dim fromMailAddress As String = "registration@mail.example"
             Dim toMailAddress As String = txtUserEmailAddress.Text
-            Dim message As New MailMessage(fromMailAddress, toMailAddress)
+            Using message As New MailMessage(fromMailAddress, toMailAddress)
 
-            message.IsBodyHtml = True
-            message.Subject = "CFD-DataLoader Registration Token"
-            message.Body = "
+                message.IsBodyHtml = True
+                message.Subject = "CFD-DataLoader Registration Token"
+                message.Body = "
                 <!DOCTYPE html>
                 <head>
                     <meta charset=""UTF-8"">
@@ -395,10 +395,12 @@ Public Class EditConfig
                 </body>
                 </html>"
 
-            Dim smtp As New SmtpClient(ApplicationConstants.SmtpHost)
-            smtp.Port = ApplicationConstants.SmtpPort
-            smtp.EnableSsl = True
-            smtp.Send(message)
+                Using smtp As New SmtpClient(ApplicationConstants.SmtpHost)
+                    smtp.Port = ApplicationConstants.SmtpPort
+                    smtp.EnableSsl = True
+                    smtp.Send(message)
+                End Using
+            End Using
             MessageBox.Show($"An Email with your Login-Token has been sent to {txtUserEmailAddress.Text}. Please proceed with entering your Login-Token.")
             TELLERO.Startup.Programm.MyAppLog.WriteLine($"Registration in progress. Email is on its way.", Reflection.MethodBase.GetCurrentMethod().Name.ToString)
             Return True
@@ -789,6 +791,11 @@ Public Class EditConfig
                 Using MyConnection As New ConnectionController(TELLERO.Startup.Programm.MyAppLog, TELLERO.Startup.Programm.MyAppSettings)
                     MyConnection.ConnectToSqlServer()
                     MyConnection.UpdateAccountName(CInt(dgvAccountData.Rows(e.RowIndex).Cells(_colAccountID).FormattedValue), dgvAccountData.Rows(e.RowIndex).Cells(_colDescription).FormattedValue)
+                    If MyConnection.HasError Then
+                        TELLERO.Startup.Programm.MyAppLog.WriteLine($"Save changes to Account-Table failed. {MyConnection.ErrorMessage}", Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+                        MessageBox.Show($"Save Description failed. See Application-Log for details.{vbCrLf}{MyConnection.ErrorMessage}", "Description", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        dgvAccountData.Rows(e.RowIndex).Cells(_colDescription).Value = _OriginalAccountDescription
+                    End If
                 End Using
             End If
         End If
@@ -816,7 +823,8 @@ Public Class EditConfig
             End Using
 
         Catch ex As Exception
-
+            TELLERO.Startup.Programm.MyAppLog.WriteLine($"Add Firewall Rule failed: {ex.Message}", Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+            MessageBox.Show($"Error adding the firewall rule: {ex.Message}")
         End Try
     End Sub
 
@@ -898,7 +906,7 @@ Public Class EditConfig
 
 
     Private Function isValid(InputValue As String, CheckType As String) As Boolean
-        Dim isValidErr As Boolean = False
+        Dim isValidErr As Boolean = InputValue = ""
         Select Case CheckType
             Case "Number"
                 For i = 1 To InputValue.Length

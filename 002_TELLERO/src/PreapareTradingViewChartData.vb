@@ -45,17 +45,17 @@ Public Class PreapareTradingViewChartData
                     lblTradingViewKey.Text = Trim(impTablData.TradingViewMappingBo.TradingViewMappingKey)
                     lblMappingID.Text = impTablData.TradingViewMappingBo.TradingViewMappingID
                     txtInstrumentName.Text = Trim(impTablData.TradingViewMappingBo.TradingViewInstrumentName)
-                    ' Loaded values count as valid until the field's Validated event checks it
-                    ' again.
-                    txtInstrumentNameIsValid = True
+                    ' A loaded value counts as valid when it is not empty, until the field's
+                    ' Validated event checks it again.
+                    txtInstrumentNameIsValid = txtInstrumentName.Text <> ""
                     txtStockExchange.Text = Trim(impTablData.TradingViewMappingBo.TradingViewStockExchange)
-                    txtStockExchangeIsValid = True
+                    txtStockExchangeIsValid = txtStockExchange.Text <> ""
                     txtIndexName.Text = Trim(impTablData.TradingViewMappingBo.TradingViewIndexName)
-                    txtIndexNameIsValid = True
+                    txtIndexNameIsValid = txtIndexName.Text <> ""
                     txtRegularTradingStart.Text = Trim(impTablData.TradingViewMappingBo.TradingViewRegularTimeStart)
-                    txtRegularTradingStartIsValid = True
+                    txtRegularTradingStartIsValid = txtRegularTradingStart.Text <> ""
                     txtRegularTradingEnd.Text = Trim(impTablData.TradingViewMappingBo.TradingViewRegularTimeEnd)
-                    txtRegularTradingEndeIsValid = True
+                    txtRegularTradingEndeIsValid = txtRegularTradingEnd.Text <> ""
                 End Using
             Catch ex As Exception
                 ' A failed lookup is only logged. The form stays open so the values can be entered
@@ -90,9 +90,9 @@ Public Class PreapareTradingViewChartData
                 impTablData.TradingViewMappingBo.TradingViewIndexName = Trim(txtIndexName.Text)
                 impTablData.TradingViewMappingBo.TradingViewRegularTimeStart = Trim(txtRegularTradingStart.Text)
                 impTablData.TradingViewMappingBo.TradingViewRegularTimeEnd = Trim(txtRegularTradingEnd.Text)
-                ' The mapping is stored before the rename. If File.Move throws, for example
-                ' because the target name already exists, the mapping stays stored and the file
-                ' keeps its old name.
+                ' The mapping is stored before the rename. If File.Move fails, for example
+                ' because the target name already exists, the mapping stays stored, the file
+                ' keeps its old name and the form shows why.
                 impTablData.InsertOrUpdateTradingViewMapping()
             End Using
             ' rename filename
@@ -101,12 +101,19 @@ Public Class PreapareTradingViewChartData
             ' Removing the file name from the full path leaves the folder with its trailing
             ' separator, which Path.Combine joins with the prefixed name.
             Dim filepath As String = Replace(startupFileNameFullPath, filename, "")
-            ' The prefix is what marks a file as done: ValidateInputFullPath rejects any path
+            ' The prefix is what marks a file as done: ValidateInputFullPath rejects any file name
             ' containing "TradingView", so a renamed file reports "already prepared" if opened
             ' again. Example: "ES_5M.csv" becomes "TradingView_ES_5M.csv".
             filename = String.Format("TradingView_{0}", filename)
             Dim NewFileName As String = Path.Combine(filepath, filename)
-            File.Move(Programm.MyStartupParams.StartupFileName, NewFileName)
+            Try
+                File.Move(Programm.MyStartupParams.StartupFileName, NewFileName)
+            Catch ex As IOException
+                Programm.MyAppLog.WriteLine(String.Format("Failed: {0}", ex.Message), MethodBase.GetCurrentMethod.Name.ToString)
+                lblResult.Text = String.Format("The file could not be renamed. {0}", ex.Message)
+                lblResult.ForeColor = Color.Red
+                Exit Sub
+            End Try
             ApplicationSounds.PlaySoundSuccess3(Programm.MyAppSettings.SoundsEnabled)
             ' DoEvents handles pending window messages before the thread blocks for 1200 ms, and
             ' then the form closes.
@@ -126,12 +133,12 @@ Public Class PreapareTradingViewChartData
             lblResult.Text = "This file does not exist any more."
             DisplayError()
         End If
-        If InputFullPath.Contains("TransactionHistory") Then
+        If Path.GetFileName(InputFullPath).Contains("TransactionHistory") Then
             isInputFullPathValid = False
             lblResult.Text = "This is not a TradingView ChartData File."
             DisplayError()
         End If
-        If InputFullPath.Contains("TradingView") Then
+        If Path.GetFileName(InputFullPath).Contains("TradingView") Then
             isInputFullPathValid = False
             lblResult.Text = "This file is allready prepared. No action required."
             DisplayError()

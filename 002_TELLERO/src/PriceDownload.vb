@@ -12,11 +12,6 @@ Public Class PriceDownload
 
         _ApiCtrl = New ApiController(Startup.Programm.MyAppLog, Startup.Programm.MyAppSettings)
 
-        ' DownloadFromDate and DownloadUptoDate are shared with the history download, which
-        ' overwrites them, so a price download after a history fetch uses the history window.
-        _ApiCtrl.DownloadFromDate = "2024-03-28T08:00:00"   'works only for Amex March
-        _ApiCtrl.DownloadUptoDate = "2024-03-28T09:00:00"   'works
-
         _ApiCtrl.DownloadTimeFrame = "5"
         _ApiCtrl.DownloadEpic = "IX.D.SMI.IFD.IP"
 
@@ -53,6 +48,11 @@ Public Class PriceDownload
     End Sub
 
     Private Sub btnDownloadPrices_Click(sender As Object, e As EventArgs) Handles btnDownloadPrices.Click
+        ' DownloadFromDate and DownloadUptoDate are shared with the history download, which
+        ' overwrites them, so the price window is set for each price download.
+        _ApiCtrl.DownloadFromDate = "2024-03-28T08:00:00"   'works only for Amex March
+        _ApiCtrl.DownloadUptoDate = "2024-03-28T09:00:00"   'works
+
         _RequestedPage = 1
 
         _ApiCtrl.GetSmiCashPrices(_RequestedPage)
@@ -86,11 +86,12 @@ Public Class PriceDownload
             lblAccountHistoryStatus.Text &= $"Status: {_ApiCtrl.DownloadStatus}  page: {_ApiCtrl.DownloadedPage} out of {_ApiCtrl.TotalPages} pages {vbNewLine}"
         End If
 
-        Do While _ApiCtrl.DownloadedPage < 2
+        Do While _ApiCtrl.DownloadedPage < _ApiCtrl.TotalPages
             _RequestedPage += 1
             _ApiCtrl.GetTransactionHistory(_RequestedPage)
             If _ApiCtrl.HasError = True Then
                 lblAccountHistoryStatus.Text &= $"Error: {_ApiCtrl.ErrorMessage}{vbNewLine}"
+                Exit Do
             Else
                 lblAccountHistoryStatus.Text &= $"Status: {_ApiCtrl.DownloadStatus}  page: {_ApiCtrl.DownloadedPage} out of {_ApiCtrl.TotalPages} pages {vbNewLine}"
             End If

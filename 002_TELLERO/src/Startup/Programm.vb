@@ -4,7 +4,7 @@ Namespace Startup
 ''' MyApplicationContext reads them.
 ''' </summary>
 Public Module Programm
-    Public ReadOnly Property CurrentVersion As String = "2.0.2.1"
+    Public ReadOnly Property CurrentVersion As String = "2.0.9.3"
     Private _MyAppPathObject As CfdDataLoaderSys.AppController.ApplicationPfade
     Public Property MyAppPathObject As CfdDataLoaderSys.AppController.ApplicationPfade
         Get
