@@ -34,12 +34,16 @@ Public Class ServiceTests
         Return Target
     End Function
 
-    Private Function WaitUntilGone(ByVal FullPath As String) As Boolean
+    Private Function WaitUntil(ByVal Condition As Func(Of Boolean)) As Boolean
         For Attempt As Integer = 1 To 150
-            If Not File.Exists(FullPath) Then Return True
+            If Condition() Then Return True
             Threading.Thread.Sleep(200)
         Next
         Return False
+    End Function
+
+    Private Function WaitUntilGone(ByVal FullPath As String) As Boolean
+        Return WaitUntil(Function() Not File.Exists(FullPath))
     End Function
 
     <Fact>
@@ -51,7 +55,8 @@ Public Class ServiceTests
         Service.HostStart()
         Try
             Assert.False(File.Exists(Pending))
-            Assert.Equal(ImportsBefore + 1, ApiImports())
+            ' The first sync runs beside the start.
+            Assert.True(WaitUntil(Function() ApiImports() = ImportsBefore + 1))
 
             Dim Transactions As String = RenameIntoDownloads(WriteTransactionExport("tmp_TransactionHistory-XYZ99-renamed.csv", "S2", "S3"))
             Dim Prepared As String = RenameIntoDownloads(WriteChartExport("tmp_TradingView_IG_US500_5.csv", 2))
@@ -88,9 +93,49 @@ Public Class ServiceTests
         Dim ImportsBefore As Integer = ApiImports()
         Dim Service As New HostedService
         Service.HostStart()
+        Assert.True(WaitUntil(Function() ReadLog(Service.MyServiceLog).Contains("No Activity outside of operational timespann.")))
         Service.HostStop()
         Assert.Equal(ImportsBefore, ApiImports())
-        Assert.Contains("No Activity outside of operational timespann.", File.ReadAllText(Service.MyAppPathObject.ServiceAppSessionLogFilename))
+    End Sub
+
+    ''' <summary>A FirstRate export written straight into the folder, in two parts.</summary>
+    <Fact>
+    Public Sub FirstRateFileWrittenDirectlyIsUploadedOnceComplete()
+        RegisteredSettings("00:00:00", "00:00:00")
+        Dim Service As New HostedService
+        Service.HostStart()
+        Try
+            Dim Export As String = Path.Combine(Service.MyAppPathObject.TransactionsDownloadPath, "FirstRate_ES_5.csv")
+            Using Writer As New StreamWriter(Export)
+                Writer.WriteLine("time,open,high,low,close,Volume")
+                Writer.WriteLine("1709629200,5100.0,5105.5,5098.25,5102.75,100")
+                Writer.Flush()
+                Threading.Thread.Sleep(3000)
+                Writer.WriteLine("1709629500,5102.75,5106.0,5101.5,5104.0,101")
+            End Using
+            Assert.True(WaitUntilGone(Export))
+        Finally
+            Service.HostStop()
+        End Try
+        Assert.Equal(2, BackendData()("chartdata").Count(Function(c) CStr(c("Instrument")) = "FirstRate_ES_5"))
+    End Sub
+
+    ''' <summary>The update check at the start finds a newer version: the service stops and the updater runs.</summary>
+    <Fact>
+    Public Sub RequiredUpdateStopsTheServiceAndStartsTheUpdater()
+        RegisteredSettings("00:00:00", "00:00:00")
+        Dim Paths As New ApplicationPfade
+        For Each Built As String In Directory.GetFiles(Path.Combine(RepositoryPath, "bin"))
+            File.Copy(Built, Path.Combine(Paths.InstallationPath, Path.GetFileName(Built)), True)
+        Next
+        Dim LogsBefore As String() = Directory.GetFiles(Paths.UserAppLogPath)
+        Dim Service As New HostedService
+        AnnounceNewerVersion(Sub() Service.HostStart())
+        Dim Log As String = File.ReadAllText(Service.MyAppPathObject.ServiceAppSessionLogFilename)
+        Assert.Contains("Download and Install new Version starting now", Log)
+        Assert.Contains("SERVICE STOP", Log)
+        Assert.DoesNotContain("Registration Status", Log)
+        Assert.True(WaitUntil(Function() Directory.GetFiles(Paths.UserAppLogPath).Except(LogsBefore).Any(Function(Updater) File.ReadAllText(Updater).Contains("UPDATE COMPLETE"))))
     End Sub
 
     <Fact>

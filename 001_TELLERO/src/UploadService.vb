@@ -164,13 +164,14 @@ Public Class UploadService
         Me.MySoftwareUpdate = New SoftwareUpdateController(Me.MyAppPathObject, Me.MyServiceLog)
         Me.MySoftwareUpdate.DeleteTempFiles()
         Me.MySoftwareUpdate.CheckUpdateReqired()
-        ' Stop is requested from inside OnStart, and the code below keeps running. doStart keeps
-        ' watchers and timer from being set up afterwards.
+        ' Stop is requested from inside OnStart and runs OnStop at once, which releases the log,
+        ' so OnStart ends here.
         If Me.MySoftwareUpdate.IsUpdateRequired = True Then
             Me.MyServiceLog.WriteLine(String.Format("Download and Install new Version starting now"), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
             Me.MySoftwareUpdate.StartUpdateHandler(Me.MyStartupParams)
             doStart = False
             Me.Stop()
+            Exit Sub
         End If
 
         '- check registration
@@ -190,6 +191,8 @@ Public Class UploadService
         If doStart = True Then
             '- Setup FileSystemWatcher
             Me.SetupFileSystemWatcher()
+            ' A watcher that could not start has stopped the service, and OnStop released the log.
+            If Me.MyServiceLog Is Nothing Then Exit Sub
             '- Process pending files
             Me.ProcessPendingItems()
         End If
@@ -274,10 +277,11 @@ Public Class UploadService
             Me.MyTransactions_FSW.EnableRaisingEvents = True
             Me.MyServiceLog.WriteLine(String.Format("FileSystemWatcher for IG-Transactions is now listening to {0} Filter: {1}", Me.MyAppPathObject.TransactionsDownloadPath, Me.MyTransactions_FSW.Filter), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
         Catch ex As Exception
-            ' Each watcher has its own Try, so one failing block requests a stop while the
-            ' remaining watchers are still set up.
+            ' Each watcher has its own Try. A failing block stops the service, which runs OnStop at
+            ' once, so no further watcher is set up.
             Me.MyServiceLog.WriteLine(String.Format("Error: FileSystemWatcher for IG-Transactions could not start. {0}", ex.Message), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
             Me.Stop()
+            Exit Sub
         End Try
 
         '- Prepared TV-ChartData
@@ -295,6 +299,7 @@ Public Class UploadService
         Catch ex As Exception
             Me.MyServiceLog.WriteLine(String.Format("Error: FileSystemWatcher for prepared TV-ChartData could not start. {0}", ex.Message), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
             Me.Stop()
+            Exit Sub
         End Try
 
         '- Direct TradingView-ChartDatafiles
@@ -312,6 +317,7 @@ Public Class UploadService
         Catch ex As Exception
             Me.MyServiceLog.WriteLine(String.Format("Error: FileSystemWatcher for direct TV-ChartData could not start. {0}", ex.Message), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
             Me.Stop()
+            Exit Sub
         End Try
 
         '- Direct FirstRate-ChartDatafiles
@@ -335,6 +341,7 @@ Public Class UploadService
         Catch ex As Exception
             Me.MyServiceLog.WriteLine(String.Format("Error: FileSystemWatcher for direct FirstRate-ChartData could not start. {0}", ex.Message), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
             Me.Stop()
+            Exit Sub
         End Try
 
         '- Direct TradingView-CBOE-VIX-ChartData
@@ -352,6 +359,7 @@ Public Class UploadService
         Catch ex As Exception
             Me.MyServiceLog.WriteLine(String.Format("Error: FileSystemWatcher for direct TradingView_CBOE_VIX-ChartData could not start. {0}", ex.Message), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
             Me.Stop()
+            Exit Sub
         End Try
 
         '-Trading View upload CME E-mini S&P settlement price per bar
@@ -441,6 +449,16 @@ Public Class UploadService
 
     '- FILE HANDLER Firstrate-ChartData
     Private Sub MyChartDataDirectFR_FSW_Renamed(ByVal sender As Object, ByVal e As FileSystemEventArgs)
+        ' A file written directly raises Created while it is still being written, so it is handled
+        ' once its writer has closed it.
+        Do While File.Exists(e.FullPath)
+            Try
+                File.Open(e.FullPath, FileMode.Open, FileAccess.Read, FileShare.None).Dispose()
+                Exit Do
+            Catch ex As IOException
+                Threading.Thread.Sleep(500)
+            End Try
+        Loop
         '- Check Software-Updates
         Me.MySoftwareUpdate = New SoftwareUpdateController(Me.MyAppPathObject, Me.MyServiceLog)
         Me.MySoftwareUpdate.DeleteTempFiles()
@@ -699,80 +717,83 @@ Public Class UploadService
         Me._ApiSyncTimer.Interval = Me._ApiServiceIntervall
         Me._ApiSyncTimer.Enabled = True
         Me._ApiSyncTimer.Start()
-        ' Runs the first sync right away on the OnStart thread instead of waiting a full interval,
-        ' so OnStart does not return until this run ends. The handler never reads sender or e, so
-        ' passing Nothing is fine.
-        Me.MyApiSyncTimer_Elapsed(Nothing, Nothing)
+        ' Runs the first sync right away as a task instead of waiting a full interval, so OnStart
+        ' returns without waiting for it. The handler never reads sender or e, so passing Nothing
+        ' is fine.
+        Threading.Tasks.Task.Run(Sub() Me.MyApiSyncTimer_Elapsed(Nothing, Nothing))
     End Sub
 
 
     ''' <summary>
     ''' Syncs broker transactions for every account in turn. It is called by the timer and once
-    ''' directly from SetupApiSyncTimer.
+    ''' right away from SetupApiSyncTimer.
     ''' </summary>
     Private Sub MyApiSyncTimer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
         Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation starting"), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
 
         '- Ausserhalb des Zeitfensters für die Durchführung der API-Synchronisation mit Brokern nichts unternehmen
-        If Now.ToLongTimeString >= Me._ApiServiceOperationStart Then
-            If Now.ToLongTimeString <= Me._ApiServiceOperationEnd Then
+        If Now.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture) >= Me._ApiServiceOperationStart Then
+            If Now.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture) <= Me._ApiServiceOperationEnd Then
                 ' System.Timers.Timer raises Elapsed on thread-pool threads and keeps firing while
                 ' a run is still going. This flag makes an overlapping tick skip the sync instead
-                ' of starting a second one. It is cleared only after the account loop finishes.
+                ' of starting a second one. It is cleared when the account loop ends, also by an error.
                 If Me._ApiSyncAllreadyInAction = False Then
                     Me._ApiSyncAllreadyInAction = True
-                    Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Download Transactions for all Accounts starting."), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
-                    Using objApiController As CfdDataLoaderSys.BusinessLogic.ApiController = New CfdDataLoaderSys.BusinessLogic.ApiController(Me.MyServiceLog, Me.MyAppSettings)
-                        '- get Accounts
-                        objApiController.GetAccounts()
-                        '- process Accounts get Transactions
-                        For Each objAccount As CfdDataLoaderSys.BusinessLogic.BO.AccountData In objApiController.Accounts
-                            ' All three of API key, user and password are required. If any is
-                            ' blank, the account is logged and skipped.
-                            If objAccount.ApiKey.Trim = "" OrElse objAccount.ApiUser.Trim = "" OrElse objAccount.ApiPassword.Trim = "" Then
-                                Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Account {0} ({1}) is not configured for API-Access. Account ignored.", objAccount.AccountName, objAccount.AccountDescription), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
-                            Else
-                                ' Configured accounts with ApiServiceActive other than 1 are
-                                ' skipped without a log line.
-                                If objAccount.ApiServiceActive = 1 Then
-                                    '- do Login
-                                    objApiController.DoLogin(objAccount)
-                                    ' A failed login moves on to the next account without a logout
-                                    ' call.
-                                    If objApiController.HasError = True Then
-                                        Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Account {0} ({1}) API-Login to IG failed. {2}", objAccount.AccountName, objAccount.AccountDescription, objApiController.ErrorMessage), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
-                                    Else
-                                        '- do DownloadTransactions
-                                        Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Account {0} ({1}) API-Download started", objAccount.AccountName, objAccount.AccountDescription), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
-                                        ' The "completed" line below is written before HasError is
-                                        ' checked, so it also appears for failed downloads.
-                                        objApiController.DonwloadTransactions(objAccount)
-                                        Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Account {0} ({1}) API-Download completed", objAccount.AccountName, objAccount.AccountDescription), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+                    Try
+                        Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Download Transactions for all Accounts starting."), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+                        Using objApiController As CfdDataLoaderSys.BusinessLogic.ApiController = New CfdDataLoaderSys.BusinessLogic.ApiController(Me.MyServiceLog, Me.MyAppSettings)
+                            '- get Accounts
+                            objApiController.GetAccounts()
+                            '- process Accounts get Transactions
+                            For Each objAccount As CfdDataLoaderSys.BusinessLogic.BO.AccountData In objApiController.Accounts
+                                ' All three of API key, user and password are required. If any is
+                                ' blank, the account is logged and skipped.
+                                If objAccount.ApiKey.Trim = "" OrElse objAccount.ApiUser.Trim = "" OrElse objAccount.ApiPassword.Trim = "" Then
+                                    Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Account {0} ({1}) is not configured for API-Access. Account ignored.", objAccount.AccountName, objAccount.AccountDescription), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+                                Else
+                                    ' Configured accounts with ApiServiceActive other than 1 are
+                                    ' skipped without a log line.
+                                    If objAccount.ApiServiceActive = 1 Then
+                                        '- do Login
+                                        objApiController.DoLogin(objAccount)
+                                        ' A failed login moves on to the next account without a logout
+                                        ' call.
                                         If objApiController.HasError = True Then
-                                            Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Account {0} ({1}) API-Download failed. {2}", objAccount.AccountName, objAccount.AccountDescription, objApiController.ErrorMessage), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
-                                            '-logout even though we have no data
-                                            objApiController.DoLogout()
+                                            Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Account {0} ({1}) API-Login to IG failed. {2}", objAccount.AccountName, objAccount.AccountDescription, objApiController.ErrorMessage), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
                                         Else
-                                            '- import downloaded Data
-                                            Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Account {0} ({1}) Import to Database started", objAccount.AccountName, objAccount.AccountDescription), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
-                                            ' The import is built from the controller itself, so
-                                            ' it works on what this account's download left there.
-                                            ' It runs before logout and before the loop moves to
-                                            ' the next account.
-                                            Using objImportDbtData As CfdDataLoaderSys.BusinessLogic.ImportAndUploadData = New CfdDataLoaderSys.BusinessLogic.ImportAndUploadData(objApiController, Me.MyServiceLog, Me.MyAppSettings)
-                                                objImportDbtData.DoImportApiData()
-                                            End Using
-                                            Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Account {0} ({1}) Import to Database completed", objAccount.AccountName, objAccount.AccountDescription), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+                                            '- do DownloadTransactions
+                                            Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Account {0} ({1}) API-Download started", objAccount.AccountName, objAccount.AccountDescription), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+                                            ' The "completed" line below is written before HasError is
+                                            ' checked, so it also appears for failed downloads.
+                                            objApiController.DonwloadTransactions(objAccount)
+                                            Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Account {0} ({1}) API-Download completed", objAccount.AccountName, objAccount.AccountDescription), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+                                            If objApiController.HasError = True Then
+                                                Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Account {0} ({1}) API-Download failed. {2}", objAccount.AccountName, objAccount.AccountDescription, objApiController.ErrorMessage), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+                                                '-logout even though we have no data
+                                                objApiController.DoLogout()
+                                            Else
+                                                '- import downloaded Data
+                                                Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Account {0} ({1}) Import to Database started", objAccount.AccountName, objAccount.AccountDescription), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+                                                ' The import is built from the controller itself, so
+                                                ' it works on what this account's download left there.
+                                                ' It runs before logout and before the loop moves to
+                                                ' the next account.
+                                                Using objImportDbtData As CfdDataLoaderSys.BusinessLogic.ImportAndUploadData = New CfdDataLoaderSys.BusinessLogic.ImportAndUploadData(objApiController, Me.MyServiceLog, Me.MyAppSettings)
+                                                    objImportDbtData.DoImportApiData()
+                                                End Using
+                                                Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Account {0} ({1}) Import to Database completed", objAccount.AccountName, objAccount.AccountDescription), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
 
-                                            '- do Logout
-                                            objApiController.DoLogout()
+                                                '- do Logout
+                                                objApiController.DoLogout()
+                                            End If
                                         End If
                                     End If
                                 End If
-                            End If
-                        Next
-                    End Using
-                    Me._ApiSyncAllreadyInAction = False
+                            Next
+                        End Using
+                    Finally
+                        Me._ApiSyncAllreadyInAction = False
+                    End Try
                     Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Download Transactions for all Accounts completed."), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
                 End If
             Else
