@@ -8,6 +8,7 @@ work of each procedure on data kept in a JSON file: loaded at start, written aft
     python3 sqlserver.py DATAFILE [PORT]      (PORT defaults to 14330, bound to 127.0.0.1)
 """
 import json
+import os
 import re
 import socketserver
 import struct
@@ -24,8 +25,10 @@ COLLATION = bytes([0x09, 0x04, 0xD0, 0x00, 0x34])
 
 
 def save():
-    with open(DATA_FILE, "w", encoding="utf-8") as f:
+    """Writes a copy and moves it over the data file, so a reader never sees it half written."""
+    with open(DATA_FILE + ".tmp", "w", encoding="utf-8") as f:
         json.dump(DB, f, indent=1)
+    os.replace(DATA_FILE + ".tmp", DATA_FILE)
 
 
 class ProcError(Exception):

@@ -98,21 +98,27 @@ Public Class ServiceTests
         Assert.Equal(ImportsBefore, ApiImports())
     End Sub
 
-    ''' <summary>A FirstRate export written straight into the folder, in two parts.</summary>
+    ''' <summary>
+    ''' A FirstRate export that appears under its name while it is still being written, in two parts.
+    ''' Its name is a link (ln) to the file being written, so the writer already holds it when Created is raised.
+    ''' </summary>
     <Fact>
     Public Sub FirstRateFileWrittenDirectlyIsUploadedOnceComplete()
         RegisteredSettings("00:00:00", "00:00:00")
         Dim Service As New HostedService
         Service.HostStart()
         Try
+            Dim Written As String = Path.Combine(Service.MyAppPathObject.TransactionsDownloadPath, "tmp_FirstRate_ES_5.part")
             Dim Export As String = Path.Combine(Service.MyAppPathObject.TransactionsDownloadPath, "FirstRate_ES_5.csv")
-            Using Writer As New StreamWriter(Export)
+            Using Writer As New StreamWriter(Written)
                 Writer.WriteLine("time,open,high,low,close,Volume")
                 Writer.WriteLine("1709629200,5100.0,5105.5,5098.25,5102.75,100")
                 Writer.Flush()
+                Process.Start("ln", $"""{Written}"" ""{Export}""").WaitForExit()
                 Threading.Thread.Sleep(3000)
                 Writer.WriteLine("1709629500,5102.75,5106.0,5101.5,5104.0,101")
             End Using
+            File.Delete(Written)
             Assert.True(WaitUntilGone(Export))
         Finally
             Service.HostStop()
