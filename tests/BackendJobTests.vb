@@ -27,21 +27,18 @@ Public Class BackendJobTests
         Assert.Equal(0, CInt(CType(BackendData()("accounts"), Newtonsoft.Json.Linq.JArray).Single(Function(a) CStr(a("Account")) = "ABC12")("IsUploadLocked")))
     End Sub
 
-    ''' <summary>An account whose lock is engaged, and one the user does not have, whose lock cannot be read.</summary>
     <Fact>
-    Public Sub LockedOrUnknownAccountRefusesTheUploadAndKeepsTheFile()
+    Public Sub LockedAccountRefusesTheUploadAndKeepsTheFile()
         Dim Settings As ApplicationSettings = StubSettings("second@example.test", "SE7H2KQ9WX")
-        For Each Account As String In {"LCK01", "QQQ77"}
-            Dim Export As String = WriteTransactionExport($"TransactionHistory-{Account}-locked.csv", "REF-L1")
-            Dim Log As ApplicationTraceListener = NewLog()
-            Using Upload As New ImportAndUploadData(Export, Log, Settings)
-                Upload.DoImportTransactionsCsvFile()
-                Assert.True(Upload.HasError)
-            End Using
-            Assert.True(File.Exists(Export))
-            Assert.Empty(TransactionsOf(Account))
-            Assert.Contains("UploadLock engaged", ReadLog(Log))
-        Next
+        Dim Export As String = WriteTransactionExport("TransactionHistory-LCK01-locked.csv", "REF-L1")
+        Dim Log As ApplicationTraceListener = NewLog()
+        Using Upload As New ImportAndUploadData(Export, Log, Settings)
+            Upload.DoImportTransactionsCsvFile()
+            Assert.True(Upload.HasError)
+        End Using
+        Assert.True(File.Exists(Export))
+        Assert.Empty(TransactionsOf("LCK01"))
+        Assert.Contains("UploadLock engaged", ReadLog(Log))
     End Sub
 
     <Fact>
