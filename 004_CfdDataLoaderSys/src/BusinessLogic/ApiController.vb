@@ -286,7 +286,6 @@ Namespace BusinessLogic
                 Dim accountDeposit As String = values("deposit").ToString()
                 Dim accountProfitLoss As String = values("profitLoss").ToString()
                 Dim accountAvailable As String = values("available").ToString()
-                httpResponse.Close()
 
                 Dim s As New StringBuilder()
                 s.AppendLine(String.Format("CST              : {0}", _CST))
@@ -309,7 +308,7 @@ Namespace BusinessLogic
                 _ErrorMessage = ex.Message
                 _HasError = True
             Finally
-                ' A response that could not be read to the end is released as well.
+                ' The response is closed on every path, also when it could not be read to the end.
                 If httpResponse IsNot Nothing Then httpResponse.Close()
             End Try
         End Sub

@@ -86,10 +86,11 @@ Public Class SoftwareUpdateController
         request.Credentials = New NetworkCredential(_MyAppPath.FtpUserName, _MyAppPath.FtpUserPwd)
         ' The file is downloaded beside the installed one, which is replaced only once the download is complete.
         Dim InstalledFile As String = System.IO.Path.Combine(_MyAppPath.InstallationPath, FileName)
+        Dim DownloadedFile As String = InstalledFile & ".download"
         Try
             Using response = DirectCast(request.GetResponse(), FtpWebResponse)
                 Using responseStream = response.GetResponseStream()
-                    Using fs = New System.IO.FileStream(InstalledFile & ".download", System.IO.FileMode.Create)
+                    Using fs = New System.IO.FileStream(DownloadedFile, System.IO.FileMode.Create)
                         Dim buffer = New Byte(1024) {}
                         Dim bytesRead As Integer
                         Do
@@ -99,11 +100,11 @@ Public Class SoftwareUpdateController
                     End Using
                 End Using
             End Using
-            File.Copy(InstalledFile & ".download", InstalledFile, True)
+            File.Copy(DownloadedFile, InstalledFile, True)
         Catch ex As Exception
             _MyAppLog.WriteLine(String.Format("Download failed. {0}", ex.Message), System.Reflection.MethodBase.GetCurrentMethod.Name.ToString)
         End Try
-        File.Delete(InstalledFile & ".download")
+        File.Delete(DownloadedFile)
     End Sub
 
     Public Sub DeleteTempFiles()
