@@ -24,7 +24,7 @@ Public Class BrokerAndUpdateTests
                 Dim LastSynchronized As Date = Account.ApiLastSynchronized
                 Api.DoLogin(Account)
                 Assert.False(Api.HasError, Api.ErrorMessage)
-                Api.DonwloadTransactions(Account)
+                Api.DownloadTransactions(Account)
                 Assert.False(Api.HasError, Api.ErrorMessage)
                 Assert.Equal(2, Api.TotalPages)
                 Assert.Equal(60, Api.IG_Transactions.Count)
@@ -52,7 +52,7 @@ Public Class BrokerAndUpdateTests
             Api.DoLogin(Account)
             Assert.True(Api.HasError)
             Assert.Contains("401", Api.ErrorMessage)
-            Api.DonwloadTransactions(Account)
+            Api.DownloadTransactions(Account)
             Assert.True(Api.HasError)
             Assert.Empty(Api.IG_Transactions)
         End Using

@@ -765,7 +765,7 @@ Public Class UploadService
                                             Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Account {0} ({1}) API-Download started", objAccount.AccountName, objAccount.AccountDescription), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
                                             ' The "completed" line below is written before HasError is
                                             ' checked, so it also appears for failed downloads.
-                                            objApiController.DonwloadTransactions(objAccount)
+                                            objApiController.DownloadTransactions(objAccount)
                                             Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Account {0} ({1}) API-Download completed", objAccount.AccountName, objAccount.AccountDescription), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
                                             If objApiController.HasError = True Then
                                                 Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Account {0} ({1}) API-Download failed. {2}", objAccount.AccountName, objAccount.AccountDescription, objApiController.ErrorMessage), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)

@@ -129,7 +129,7 @@ Public Class PriceDownload
                     ' transaction download fails.
                     ApiCtrl.DoLogin(Account)
                     If ApiCtrl.HasError = False Then
-                        ApiCtrl.DonwloadTransactions(Account)
+                        ApiCtrl.DownloadTransactions(Account)
                         If ApiCtrl.HasError = True Then
                             ApiCtrl.DoLogout()
                         Else

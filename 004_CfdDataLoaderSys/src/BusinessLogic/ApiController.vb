@@ -48,7 +48,7 @@ Namespace BusinessLogic
         Private _ErrorMessage As String
 
         ' Paging related information
-        Private _DonwloadedPage As Integer
+        Private _DownloadedPage As Integer
         Private _TotalPages As Integer
 
         ' Download Options
@@ -80,7 +80,7 @@ Namespace BusinessLogic
 
         ReadOnly Property DownloadedPage As Integer
             Get
-                Return _DonwloadedPage
+                Return _DownloadedPage
             End Get
         End Property
 
@@ -411,10 +411,10 @@ Namespace BusinessLogic
                 Dim strPageSize As String = MetaData_Stufen2("pageSize").ToString()
                 Dim strPageNumber As String = MetaData_Stufen2("pageNumber").ToString()
                 Dim strTotalPages As String = MetaData_Stufen2("totalPages").ToString()
-                ' These two values drive the paging loop in DonwloadTransactions. If either field
+                ' These two values drive the paging loop in DownloadTransactions. If either field
                 ' is missing or not numeric, CInt or the lookup throws, and the Catch below
                 ' handles it.
-                _DonwloadedPage = CInt(strPageNumber)
+                _DownloadedPage = CInt(strPageNumber)
                 _TotalPages = CInt(strTotalPages)
 
                 _httpResponse.Close()
@@ -451,7 +451,7 @@ Namespace BusinessLogic
                 Dim TransactionArray As Newtonsoft.Json.Linq.JArray = JArray.Parse(transactions)
 
                 For Each transactionItem As Newtonsoft.Json.Linq.JObject In TransactionArray.Children()
-                    ' Each page appends to the same list. Only DonwloadTransactions clears it.
+                    ' Each page appends to the same list. Only DownloadTransactions clears it.
                     _IG_Transactions.Add(New IG_Transaction(transactionItem))
                 Next
 
@@ -463,7 +463,7 @@ Namespace BusinessLogic
                 Dim strPageSize As String = MetaData_Stufen2("pageSize").ToString()
                 Dim strPageNumber As String = MetaData_Stufen2("pageNumber").ToString()
                 Dim strTotalPages As String = MetaData_Stufen2("totalPages").ToString()
-                _DonwloadedPage = CInt(strPageNumber)
+                _DownloadedPage = CInt(strPageNumber)
                 _TotalPages = CInt(strTotalPages)
                 _httpResponse.Close()
                 _DownloadStatus = String.Format("Transactions downloaded.")
@@ -476,7 +476,7 @@ Namespace BusinessLogic
             End Try
         End Sub
 
-        Sub DonwloadTransactions(ByVal CurrentAccount As AccountData)
+        Sub DownloadTransactions(ByVal CurrentAccount As AccountData)
             _MyAppLog.WriteLine(String.Format("API-Synchronzation Account {0} ({1}) Download from IG started.", CurrentAccount.AccountName, CurrentAccount.AccountDescription), System.Reflection.MethodInfo.GetCurrentMethod.Name.ToString)
 
             ' Clearing first keeps one account's transactions from mixing with those of the
