@@ -25,35 +25,33 @@ Public Class Candle
     Private _UperWick As Decimal
     Private _LowerWick As Decimal
 
-    Private _helper As String
-    Private _helperJ As Newtonsoft.Json.Linq.JObject
+    Private _BidAsk As Newtonsoft.Json.Linq.JObject
 
     Sub New(PriceJson As Newtonsoft.Json.Linq.JObject, TimeFrameCode As String)
 
         _CandleTimeFrame = TimeFrameCode
 
-        _helper = PriceJson("snapshotTime").ToString
         ' The implicit string-to-DateTime conversion parses with the current culture and throws if
         ' it fails.
-        _SnapshotTime = _helper.Replace("/", "-") 'CDate format for SQL server is 1976-09-20T00:00:00
+        _SnapshotTime = PriceJson("snapshotTime").ToString.Replace("/", "-") 'CDate format for SQL server is 1976-09-20T00:00:00
 
-        _helperJ = PriceJson("openPrice")
+        _BidAsk = PriceJson("openPrice")
         ' A missing or non-numeric bid or ask throws. The JSON prices have a dot as decimal
         ' separator under every culture.
-        _BidOpen = Decimal.Parse(_helperJ("bid"), Globalization.CultureInfo.InvariantCulture)
-        _AskOpen = Decimal.Parse(_helperJ("ask"), Globalization.CultureInfo.InvariantCulture)
+        _BidOpen = Decimal.Parse(_BidAsk("bid"), Globalization.CultureInfo.InvariantCulture)
+        _AskOpen = Decimal.Parse(_BidAsk("ask"), Globalization.CultureInfo.InvariantCulture)
 
-        _helperJ = PriceJson("closePrice")
-        _BidClose = Decimal.Parse(_helperJ("bid"), Globalization.CultureInfo.InvariantCulture)
-        _AskClose = Decimal.Parse(_helperJ("ask"), Globalization.CultureInfo.InvariantCulture)
+        _BidAsk = PriceJson("closePrice")
+        _BidClose = Decimal.Parse(_BidAsk("bid"), Globalization.CultureInfo.InvariantCulture)
+        _AskClose = Decimal.Parse(_BidAsk("ask"), Globalization.CultureInfo.InvariantCulture)
 
-        _helperJ = PriceJson("highPrice")
-        _BidHigh = Decimal.Parse(_helperJ("bid"), Globalization.CultureInfo.InvariantCulture)
-        _AskHigh = Decimal.Parse(_helperJ("ask"), Globalization.CultureInfo.InvariantCulture)
+        _BidAsk = PriceJson("highPrice")
+        _BidHigh = Decimal.Parse(_BidAsk("bid"), Globalization.CultureInfo.InvariantCulture)
+        _AskHigh = Decimal.Parse(_BidAsk("ask"), Globalization.CultureInfo.InvariantCulture)
 
-        _helperJ = PriceJson("lowPrice")
-        _BidLow = Decimal.Parse(_helperJ("bid"), Globalization.CultureInfo.InvariantCulture)
-        _AskLow = Decimal.Parse(_helperJ("ask"), Globalization.CultureInfo.InvariantCulture)
+        _BidAsk = PriceJson("lowPrice")
+        _BidLow = Decimal.Parse(_BidAsk("bid"), Globalization.CultureInfo.InvariantCulture)
+        _AskLow = Decimal.Parse(_BidAsk("ask"), Globalization.CultureInfo.InvariantCulture)
 
     End Sub
 
