@@ -1,5 +1,4 @@
 Imports System.ComponentModel
-Imports CfdDataLoaderSys.AppController.ApplicationSettings
 Imports System.Globalization
 Imports System.Xml
 
@@ -1027,7 +1026,7 @@ Public Class ApplicationSettings
                         ' The case must match.
                         Return CType([Enum].Parse(GetType(FormWindowState), SettingValue), FormWindowState)
                     ElseIf direction = ConversionDirection.ToStringValue Then
-                        Return String.Format("{0}", _SettingValueObject.ToString)
+                        Return _SettingValueObject.ToString
 
                     Else
                         Return Nothing
@@ -1045,7 +1044,7 @@ Public Class ApplicationSettings
                         ' ArgumentException.
                         Return CType([Enum].Parse(GetType(LogLevel), SettingValue), LogLevel)
                     ElseIf direction = ConversionDirection.ToStringValue Then
-                        Return String.Format("{0}", _SettingValueObject.ToString)
+                        Return _SettingValueObject.ToString
                     Else
                         Return Nothing
                     End If

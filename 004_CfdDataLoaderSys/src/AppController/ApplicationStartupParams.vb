@@ -73,7 +73,7 @@ Public Class ApplicationStartupParams
         _EntryPoint = EntryPoint
 
         'Get the arguments from the command promt
-        Dim argList() As String = Environment.GetCommandLineArgs.ToArray
+        Dim argList() As String = Environment.GetCommandLineArgs
 
         'Get startup mode and filename if exists
         _StartupMode = ""

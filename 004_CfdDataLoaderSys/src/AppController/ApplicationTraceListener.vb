@@ -24,7 +24,7 @@ Public Class ApplicationTraceListener
         Write(msg, "")
     End Sub
 
-    Public Overloads Overrides Sub write(ByVal msg As String, ByVal methodInfo As String)
+    Public Overloads Overrides Sub Write(ByVal msg As String, ByVal methodInfo As String)
         MyBase.Write(formatedLogEntry(msg, methodInfo))
         MyBase.Flush()
     End Sub
@@ -122,7 +122,7 @@ Public Class ApplicationTraceListener
         Next
 
         If intDeleted = 0 Then
-            WriteLine(String.Format("No Logfiles deleted."), "Log-Housekeeping")
+            WriteLine("No Logfiles deleted.", "Log-Housekeeping")
         Else
             WriteLine(String.Format("Nbr of deleted Logifles: {0}", intDeleted), "Log-Housekeeping")
         End If

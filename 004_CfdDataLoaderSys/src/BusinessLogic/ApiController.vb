@@ -466,7 +466,7 @@ Namespace BusinessLogic
                 _DownloadedPage = CInt(strPageNumber)
                 _TotalPages = CInt(strTotalPages)
                 _httpResponse.Close()
-                _DownloadStatus = String.Format("Transactions downloaded.")
+                _DownloadStatus = "Transactions downloaded."
                 _ErrorMessage = ""
                 _HasError = False
             Catch ex As Exception

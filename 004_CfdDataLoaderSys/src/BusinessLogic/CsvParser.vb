@@ -322,7 +322,6 @@ Namespace BusinessLogic
     Public Sub New(AppTraceListener As ApplicationTraceListener, NewFileFullPath As String)
       _IsFileValid = False
       _MyAppLog = AppTraceListener
-      _IsFileValid = False
       _ValidationMessage = ""
       _AccountName = ""
       _ParsedRowCount = 0
@@ -351,7 +350,7 @@ Namespace BusinessLogic
       ' The comparison ignores case, so ".csv" and ".Csv" both pass.
       If Path.GetExtension(_FileFullPath).ToUpper <> ".CSV" Then
         _ValidationMessage = String.Format("This file is not a csv-file: {0}", _FileFullPath)
-        _MyAppLog.WriteLine(String.Format("{0}", _ValidationMessage), "ValidateFileName")
+        _MyAppLog.WriteLine(_ValidationMessage, "ValidateFileName")
         _IsFileValid = False
         Exit Sub
       End If
@@ -362,7 +361,7 @@ Namespace BusinessLogic
 
       If FileNameParts(0) <> "TransactionHistory" OrElse FileNameParts.Length < 2 Then
         _ValidationMessage = String.Format("This file is not a IG-TransactionHistroy file: {0}", _FileFullPath)
-        _MyAppLog.WriteLine(String.Format("{0}", _ValidationMessage), "ValidateFileName")
+        _MyAppLog.WriteLine(_ValidationMessage, "ValidateFileName")
         _IsFileValid = False
         Exit Sub
       End If
@@ -458,7 +457,6 @@ Namespace BusinessLogic
     Public Sub New(AppTraceListener As ApplicationTraceListener, NewFileFullPath As String)
       _IsFileValid = False
       _MyAppLog = AppTraceListener
-      _IsFileValid = False
       _ValidationMessage = ""
       _InstrumentName = ""
       _ParsedRowCount = 0
@@ -486,7 +484,7 @@ Namespace BusinessLogic
 
       If Path.GetExtension(_FileFullPath).ToUpper <> ".CSV" Then
         _ValidationMessage = String.Format("This file is not a csv-file: {0}", _FileFullPath)
-        _MyAppLog.WriteLine(String.Format("{0}", _ValidationMessage), "ValidateFileName")
+        _MyAppLog.WriteLine(_ValidationMessage, "ValidateFileName")
         _IsFileValid = False
         Exit Sub
       End If
@@ -501,7 +499,7 @@ Namespace BusinessLogic
         FileNameParts(0) <> "CBOE" And
         FileNameParts(0) <> "CME" Then
         _ValidationMessage = String.Format("This file is not a ChartData file: {0}", _FileFullPath)
-        _MyAppLog.WriteLine(String.Format("{0}", _ValidationMessage), "ValidateFileName")
+        _MyAppLog.WriteLine(_ValidationMessage, "ValidateFileName")
         _IsFileValid = False
         Exit Sub
       End If

@@ -149,15 +149,15 @@ Namespace BusinessLogic
                                 DeleteUploadedFile()
                             End If
                         Else
-                            _MyAppLog.WriteLine(String.Format("Upload failed."), Reflection.MethodBase.GetCurrentMethod.Name.ToString)
+                            _MyAppLog.WriteLine("Upload failed.", Reflection.MethodBase.GetCurrentMethod.Name.ToString)
                         End If
                     Else
-                        _MyAppLog.WriteLine(String.Format("Upload not possible. UploadLock engaged."), Reflection.MethodBase.GetCurrentMethod.Name.ToString)
+                        _MyAppLog.WriteLine("Upload not possible. UploadLock engaged.", Reflection.MethodBase.GetCurrentMethod.Name.ToString)
                         _HasError = True
                         Disconnect()
                     End If
                 Else
-                    _MyAppLog.WriteLine(String.Format("Upload not possible. SQL-Connection failed"), Reflection.MethodBase.GetCurrentMethod.Name.ToString)
+                    _MyAppLog.WriteLine("Upload not possible. SQL-Connection failed", Reflection.MethodBase.GetCurrentMethod.Name.ToString)
                     _HasError = True
                 End If
             End If
@@ -188,10 +188,10 @@ Namespace BusinessLogic
                             DeleteUploadedFile()
                         End If
                     Else
-                        _MyAppLog.WriteLine(String.Format("Upload not possible. File validation failed"), Reflection.MethodBase.GetCurrentMethod.Name.ToString)
+                        _MyAppLog.WriteLine("Upload not possible. File validation failed", Reflection.MethodBase.GetCurrentMethod.Name.ToString)
                     End If
                 Else
-                    _MyAppLog.WriteLine(String.Format("Upload not possible. SQL-Connection failed"), Reflection.MethodBase.GetCurrentMethod.Name.ToString)
+                    _MyAppLog.WriteLine("Upload not possible. SQL-Connection failed", Reflection.MethodBase.GetCurrentMethod.Name.ToString)
                     _HasError = True
                 End If
             End If
@@ -225,15 +225,15 @@ Namespace BusinessLogic
                             DeleteUploadedFile()
                         End If
                     Else
-                        _MyAppLog.WriteLine(String.Format("Upload failed."), "Upload-API")
+                        _MyAppLog.WriteLine("Upload failed.", "Upload-API")
                     End If
                 Else
-                    _MyAppLog.WriteLine(String.Format("Upload not possible. UploadLock engaged."), "Upload-API")
+                    _MyAppLog.WriteLine("Upload not possible. UploadLock engaged.", "Upload-API")
                     _HasError = True
                     Disconnect()
                 End If
             Else
-                _MyAppLog.WriteLine(String.Format("Upload not possible. SQL-Connection failed"), "Upload-API")
+                _MyAppLog.WriteLine("Upload not possible. SQL-Connection failed", "Upload-API")
                 _HasError = True
             End If
         End Sub

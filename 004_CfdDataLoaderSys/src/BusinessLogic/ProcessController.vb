@@ -40,11 +40,11 @@ Namespace BusinessLogic
                 _MyAppExecutingPath = isProcesses(0).MainModule.FileName
 
                 If isProcesses(0).CloseMainWindow Then
-                    _MyAppLog.WriteLine(String.Format("Desktop Application shutdown completed"), Reflection.MethodBase.GetCurrentMethod.Name.ToString)
+                    _MyAppLog.WriteLine("Desktop Application shutdown completed", Reflection.MethodBase.GetCurrentMethod.Name.ToString)
                 Else
                     ' sollte das Schließen des Hauptfensters nicht möglich sein, kann die Anwendung auch over Kill beendet werden.
                     isProcesses(0).Kill()
-                    _MyAppLog.WriteLine(String.Format("Desktop Application forced shutdown completed"), Reflection.MethodBase.GetCurrentMethod.Name.ToString)
+                    _MyAppLog.WriteLine("Desktop Application forced shutdown completed", Reflection.MethodBase.GetCurrentMethod.Name.ToString)
                 End If
             End If
 
@@ -56,7 +56,7 @@ Namespace BusinessLogic
             myProcessInfo.FileName = Path.Combine(_MyAppPath.InstallationPath, "CfdDataLoader.exe")
             myProcessInfo.Arguments = MyStartupParams.ProcessArgumentsForDesktop
             Process.Start(myProcessInfo)
-            _MyAppLog.WriteLine(String.Format("Desktop Application restarted"), Reflection.MethodBase.GetCurrentMethod.Name.ToString)
+            _MyAppLog.WriteLine("Desktop Application restarted", Reflection.MethodBase.GetCurrentMethod.Name.ToString)
         End Sub
         Public Sub StopCfdDataService()
             Dim mySvc As New CfdDataServiceController(_MyAppLog)

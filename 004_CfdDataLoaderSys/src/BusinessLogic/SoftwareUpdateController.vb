@@ -62,7 +62,7 @@ Public Class SoftwareUpdateController
         _deployedAt = XmlDoc.GetElementsByTagName("deployedAt").Item(0).InnerText
         If "2.0.9.3" = AvailableVersion Then
             _IsUpdateRequired = False
-            _MyAppLog.WriteLine(String.Format("Check-For-Update completed. No Updates available"), System.Reflection.MethodBase.GetCurrentMethod.Name.ToString)
+            _MyAppLog.WriteLine("Check-For-Update completed. No Updates available", System.Reflection.MethodBase.GetCurrentMethod.Name.ToString)
         Else
             _IsUpdateRequired = True
             Dim FilesToDownload As XmlNodeList = XmlDoc.GetElementsByTagName("file")
@@ -109,7 +109,7 @@ Public Class SoftwareUpdateController
 
     Public Sub DeleteTempFiles()
         'Lösche alle Dateien in UpdateFolder
-        _MyAppLog.WriteLine(String.Format("Cleanup temp UpdateFiles"), System.Reflection.MethodBase.GetCurrentMethod.Name.ToString)
+        _MyAppLog.WriteLine("Cleanup temp UpdateFiles", System.Reflection.MethodBase.GetCurrentMethod.Name.ToString)
         For Each TempFile As String In Directory.GetFiles(_MyAppPath.UpdatePath)
             File.Delete(TempFile)
         Next
