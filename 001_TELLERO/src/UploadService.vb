@@ -140,9 +140,8 @@ Public Class UploadService
 
         '- ApplicationSpecific
         Me.MyAppPathObject = New CfdDataLoaderSys.AppController.ApplicationPfade
-        Dim stlAppLog As String = Me.MyAppPathObject.ServiceAppSessionLogFilename
         ' The log is created first so every later step, including a failed check, is recorded.
-        Me.MyServiceLog = New CfdDataLoaderSys.AppController.ApplicationTraceListener(stlAppLog, "ServiceLog")
+        Me.MyServiceLog = New CfdDataLoaderSys.AppController.ApplicationTraceListener(Me.MyAppPathObject.ServiceAppSessionLogFilename, "ServiceLog")
         Me.MyStartupParams = New CfdDataLoaderSys.AppController.ApplicationStartupParams("SERVICE")
         '- MyFileSystemWatcher#
         Me.MyTransactions_FSW = New FileSystemWatcher
@@ -617,7 +616,7 @@ Public Class UploadService
         Me.MyServiceLog.WriteLine("Upload IG-Transactions started", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
         Me.MyServiceLog.WriteLine("-------------------------------------------------------------------------------------------------------", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
 
-        Dim hasError As Boolean = Nothing
+        Dim hasError As Boolean
         '- Check File
         Dim objTransactionsFileNameValidator As CfdDataLoaderSys.BusinessLogic.TransactionsFileNameValidator = New CfdDataLoaderSys.BusinessLogic.TransactionsFileNameValidator(Me.MyServiceLog, csvFileFullPath)
         ' A rejected name never reaches the import, so this method neither uploads nor deletes
@@ -662,7 +661,7 @@ Public Class UploadService
     Private Sub UploadChartDataFile(ByVal csvFileFullPath As String)
         Me.MyServiceLog.WriteLine("Upload ChartData started", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
         Me.MyServiceLog.WriteLine("-------------------------------------------------------------------------------------------------------", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
-        Dim hasError As Boolean = Nothing
+        Dim hasError As Boolean
 
         '- Check File
         Dim objChartDataFileNameValidator As CfdDataLoaderSys.BusinessLogic.ChartDataFileNameValidator = New CfdDataLoaderSys.BusinessLogic.ChartDataFileNameValidator(Me.MyServiceLog, csvFileFullPath)
@@ -778,8 +777,8 @@ Public Class UploadService
                                                 ' it works on what this account's download left there.
                                                 ' It runs before logout and before the loop moves to
                                                 ' the next account.
-                                                Using objImportDbtData As CfdDataLoaderSys.BusinessLogic.ImportAndUploadData = New CfdDataLoaderSys.BusinessLogic.ImportAndUploadData(objApiController, Me.MyServiceLog, Me.MyAppSettings)
-                                                    objImportDbtData.DoImportApiData()
+                                                Using objImportApiData As CfdDataLoaderSys.BusinessLogic.ImportAndUploadData = New CfdDataLoaderSys.BusinessLogic.ImportAndUploadData(objApiController, Me.MyServiceLog, Me.MyAppSettings)
+                                                    objImportApiData.DoImportApiData()
                                                 End Using
                                                 Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Account {0} ({1}) Import to Database completed", objAccount.AccountName, objAccount.AccountDescription), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
 
