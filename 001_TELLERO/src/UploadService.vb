@@ -166,7 +166,7 @@ Public Class UploadService
         ' Stop is requested from inside OnStart and runs OnStop at once, which releases the log,
         ' so OnStart ends here.
         If Me.MySoftwareUpdate.IsUpdateRequired = True Then
-            Me.MyServiceLog.WriteLine(String.Format("Download and Install new Version starting now"), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+            Me.MyServiceLog.WriteLine("Download and Install new Version starting now", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
             Me.MySoftwareUpdate.StartUpdateHandler(Me.MyStartupParams)
             doStart = False
             Me.Stop()
@@ -179,7 +179,7 @@ Public Class UploadService
         ' Only an exact "Registered" lets the service go on. Any other value stops it before
         ' watchers or timer exist.
         If Me._es.DecryptData(Me.MyAppSettings.RegistrationStatus) <> "Registered" Then
-            Me.MyServiceLog.WriteLine(String.Format("Registration is not completed yet. Service Start not possible."), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+            Me.MyServiceLog.WriteLine("Registration is not completed yet. Service Start not possible.", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
             doStart = False
             Me.Stop()
         End If
@@ -255,7 +255,7 @@ Public Class UploadService
 
     Private Sub SetupFileSystemWatcher()
         '- Transactions
-        Me.MyServiceLog.WriteLine(String.Format("Listening to DownloadFolder for IG-Transactions starting now."), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+        Me.MyServiceLog.WriteLine("Listening to DownloadFolder for IG-Transactions starting now.", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
         Try
             Me.MyTransactions_FSW.Path = Me.MyAppPathObject.TransactionsDownloadPath
             ' All six watchers share one folder, and their name prefixes do not overlap, so each
@@ -284,7 +284,7 @@ Public Class UploadService
         End Try
 
         '- Prepared TV-ChartData
-        Me.MyServiceLog.WriteLine(String.Format("Listening to DownloadFolder for prepared TV-ChartData starting now."), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+        Me.MyServiceLog.WriteLine("Listening to DownloadFolder for prepared TV-ChartData starting now.", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
         Try
             Me.MyChartDataPrepared_FSW.Path = Me.MyAppPathObject.TransactionsDownloadPath
             Me.MyChartDataPrepared_FSW.Filter = "TradingView_*.csv"
@@ -302,7 +302,7 @@ Public Class UploadService
         End Try
 
         '- Direct TradingView-ChartDatafiles
-        Me.MyServiceLog.WriteLine(String.Format("Listening to DownloadFolder for direct TV-ChartData starting now."), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+        Me.MyServiceLog.WriteLine("Listening to DownloadFolder for direct TV-ChartData starting now.", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
         Try
             Me.MyChartDataDirectTV_FSW.Path = Me.MyAppPathObject.TransactionsDownloadPath
             Me.MyChartDataDirectTV_FSW.Filter = "IG_*.csv"
@@ -320,7 +320,7 @@ Public Class UploadService
         End Try
 
         '- Direct FirstRate-ChartDatafiles
-        Me.MyServiceLog.WriteLine(String.Format("Listening to DownloadFolder for direct FirstRate-ChartData starting now."), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+        Me.MyServiceLog.WriteLine("Listening to DownloadFolder for direct FirstRate-ChartData starting now.", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
         Try
             Me.MyChartDataDirectFR_FSW.Path = Me.MyAppPathObject.TransactionsDownloadPath
             Me.MyChartDataDirectFR_FSW.Filter = "FirstRate_*.csv"
@@ -344,7 +344,7 @@ Public Class UploadService
         End Try
 
         '- Direct TradingView-CBOE-VIX-ChartData
-        Me.MyServiceLog.WriteLine(String.Format("Listening to DownloadFolder for direct TradingView-CBOE-VIX-ChartData starting now."), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+        Me.MyServiceLog.WriteLine("Listening to DownloadFolder for direct TradingView-CBOE-VIX-ChartData starting now.", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
         Try
             Me.MyChartDataCBOE_VIX_FSW.Path = Me.MyAppPathObject.TransactionsDownloadPath
             Me.MyChartDataCBOE_VIX_FSW.Filter = "CBOE_DLY_VIX*.csv"
@@ -362,7 +362,7 @@ Public Class UploadService
         End Try
 
         '-Trading View upload CME E-mini S&P settlement price per bar
-        Me.MyServiceLog.WriteLine(String.Format("Listening to DownloadFolder for direct TradingView-CME-SettlementPrice-ChartData starting now."), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+        Me.MyServiceLog.WriteLine("Listening to DownloadFolder for direct TradingView-CME-SettlementPrice-ChartData starting now.", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
         Try
             Me.MyChartDataSETL_FSW.Path = Me.MyAppPathObject.TransactionsDownloadPath
             Me.MyChartDataSETL_FSW.Filter = "CME_MINI_DL_ES*.csv"
@@ -391,7 +391,7 @@ Public Class UploadService
         Me.MySoftwareUpdate.DeleteTempFiles()
         Me.MySoftwareUpdate.CheckUpdateReqired()
         If Me.MySoftwareUpdate.IsUpdateRequired = True Then
-            Me.MyServiceLog.WriteLine(String.Format("Download and Install new Version starting now"), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+            Me.MyServiceLog.WriteLine("Download and Install new Version starting now", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
             Me.MySoftwareUpdate.StartUpdateHandler(Me.MyStartupParams)
             Me.Stop()
         Else
@@ -409,7 +409,7 @@ Public Class UploadService
         Me.MySoftwareUpdate.DeleteTempFiles()
         Me.MySoftwareUpdate.CheckUpdateReqired()
         If Me.MySoftwareUpdate.IsUpdateRequired = True Then
-            Me.MyServiceLog.WriteLine(String.Format("Download and Install new Version starting now"), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+            Me.MyServiceLog.WriteLine("Download and Install new Version starting now", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
             Me.MySoftwareUpdate.StartUpdateHandler(Me.MyStartupParams)
             Me.Stop()
         Else
@@ -426,7 +426,7 @@ Public Class UploadService
         Me.MySoftwareUpdate.DeleteTempFiles()
         Me.MySoftwareUpdate.CheckUpdateReqired()
         If Me.MySoftwareUpdate.IsUpdateRequired = True Then
-            Me.MyServiceLog.WriteLine(String.Format("Download and Install new Version starting now"), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+            Me.MyServiceLog.WriteLine("Download and Install new Version starting now", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
             Me.MySoftwareUpdate.StartUpdateHandler(Me.MyStartupParams)
             Me.Stop()
         Else
@@ -463,7 +463,7 @@ Public Class UploadService
         Me.MySoftwareUpdate.DeleteTempFiles()
         Me.MySoftwareUpdate.CheckUpdateReqired()
         If Me.MySoftwareUpdate.IsUpdateRequired = True Then
-            Me.MyServiceLog.WriteLine(String.Format("Download and Install new Version starting now"), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+            Me.MyServiceLog.WriteLine("Download and Install new Version starting now", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
             Me.MySoftwareUpdate.StartUpdateHandler(Me.MyStartupParams)
             Me.Stop()
         Else
@@ -491,7 +491,7 @@ Public Class UploadService
         Me.MySoftwareUpdate.DeleteTempFiles()
         Me.MySoftwareUpdate.CheckUpdateReqired()
         If Me.MySoftwareUpdate.IsUpdateRequired = True Then
-            Me.MyServiceLog.WriteLine(String.Format("Download and Install new Version starting now"), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+            Me.MyServiceLog.WriteLine("Download and Install new Version starting now", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
             Me.MySoftwareUpdate.StartUpdateHandler(Me.MyStartupParams)
             Me.Stop()
         Else
@@ -515,7 +515,7 @@ Public Class UploadService
         Me.MySoftwareUpdate.DeleteTempFiles()
         Me.MySoftwareUpdate.CheckUpdateReqired()
         If Me.MySoftwareUpdate.IsUpdateRequired = True Then
-            Me.MyServiceLog.WriteLine(String.Format("Download and Install new Version starting now"), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+            Me.MyServiceLog.WriteLine("Download and Install new Version starting now", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
             Me.MySoftwareUpdate.StartUpdateHandler(Me.MyStartupParams)
             Me.Stop()
         Else
@@ -539,7 +539,7 @@ Public Class UploadService
     ''' </summary>
     Private Sub ProcessPendingItems()
         '- Process pending files in downloads directory
-        Me.MyServiceLog.WriteLine(String.Format("Process pending files started"), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+        Me.MyServiceLog.WriteLine("Process pending files started", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
         Dim iAnzProcessed As Integer
         Dim entries As String() = Directory.GetFiles(Me.MyAppPathObject.TransactionsDownloadPath)
         For Each entry In entries
@@ -728,7 +728,7 @@ Public Class UploadService
     ''' right away from SetupApiSyncTimer.
     ''' </summary>
     Private Sub MyApiSyncTimer_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
-        Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation starting"), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+        Me.MyServiceLog.WriteLine("API-Synchronzation starting", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
 
         '- Ausserhalb des Zeitfensters für die Durchführung der API-Synchronisation mit Brokern nichts unternehmen
         If Now.ToString("HH:mm:ss", Globalization.CultureInfo.InvariantCulture) >= Me._ApiServiceOperationStart Then
@@ -739,7 +739,7 @@ Public Class UploadService
                 If Me._ApiSyncAllreadyInAction = False Then
                     Me._ApiSyncAllreadyInAction = True
                     Try
-                        Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Download Transactions for all Accounts starting."), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+                        Me.MyServiceLog.WriteLine("API-Synchronzation Download Transactions for all Accounts starting.", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
                         Using objApiController As CfdDataLoaderSys.BusinessLogic.ApiController = New CfdDataLoaderSys.BusinessLogic.ApiController(Me.MyServiceLog, Me.MyAppSettings)
                             '- get Accounts
                             objApiController.GetAccounts()
@@ -793,17 +793,17 @@ Public Class UploadService
                     Finally
                         Me._ApiSyncAllreadyInAction = False
                     End Try
-                    Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation Download Transactions for all Accounts completed."), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+                    Me.MyServiceLog.WriteLine("API-Synchronzation Download Transactions for all Accounts completed.", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
                 End If
             Else
-                Me.MyServiceLog.WriteLine(String.Format("No Activity outside of operational timespann."), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+                Me.MyServiceLog.WriteLine("No Activity outside of operational timespann.", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
             End If
         Else
-            Me.MyServiceLog.WriteLine(String.Format("No Activity outside of operational timespann."), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+            Me.MyServiceLog.WriteLine("No Activity outside of operational timespann.", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
         End If
 
 
-        Me.MyServiceLog.WriteLine(String.Format("API-Synchronzation completed"), System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
+        Me.MyServiceLog.WriteLine("API-Synchronzation completed", System.Reflection.MethodBase.GetCurrentMethod().Name.ToString)
     End Sub
 
 
