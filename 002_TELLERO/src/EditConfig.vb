@@ -121,9 +121,9 @@ Public Class EditConfig
         AddHandler _logRefreshTimer.Tick, AddressOf LogRefreshLoader
         rbShowServiceLog.Select()
         If TELLERO.Startup.Programm.MySoftwareUpdate.IsUpdateRequired Then
-            Me.Text = "Cfd-Data Loader - Desktop  (2.0.9.3)  An Update is available!"
+            Me.Text = String.Format("Cfd-Data Loader - Desktop  ({0})  An Update is available!", TELLERO.Startup.Programm.CurrentVersion)
         Else
-            Me.Text = "Cfd-Data Loader - Desktop  (2.0.9.3)"
+            Me.Text = String.Format("Cfd-Data Loader - Desktop  ({0})", TELLERO.Startup.Programm.CurrentVersion)
         End If
 
         _es = New EncryptionServices("ENCRYPTION_KEY_PLACEHOLDER")

@@ -6,9 +6,9 @@ Public Class ViewTransactions
     Private Sub ViewTransactions_Load(sender As Object, e As EventArgs) Handles Me.Load
 
         If Programm.MySoftwareUpdate.IsUpdateRequired = True Then
-            Me.Text = String.Format("Cfd-Data Loader - Desktop  ({0})  An Update is available!", "2.0.9.3")
+            Me.Text = String.Format("Cfd-Data Loader - Desktop  ({0})  An Update is available!", Programm.CurrentVersion)
         Else
-            Me.Text = String.Format("Cfd-Data Loader - Desktop  ({0})", "2.0.9.3")
+            Me.Text = String.Format("Cfd-Data Loader - Desktop  ({0})", Programm.CurrentVersion)
         End If
 
         ShowTransactionsData()
