@@ -6,7 +6,7 @@ Imports TELLERO.Startup
 Public Class UploadTransactions
     Private _HasError As Boolean = False
 
-    Private Sub UploadMessage_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub UploadTransactions_Load(sender As Object, e As EventArgs) Handles Me.Load
 
         If Programm.MySoftwareUpdate.IsUpdateRequired = True Then
             Me.Text = String.Format("Cfd-Data Loader - Desktop  ({0})  An Update is available!", Programm.CurrentVersion)
@@ -40,14 +40,11 @@ Public Class UploadTransactions
     Private Sub ShowLogContent()
         Try
 
-            Dim mStr As String
             ' FileShare.ReadWrite lets the log be opened while the application log may still hold
             ' it open for writing.
             Using mFileStream As FileStream = New FileStream(Programm.MyAppLog.LogFileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                 Using reader As StreamReader = New StreamReader(mFileStream)
-                    mStr = reader.ReadToEnd()
-
-                    txtLogContent.Text = mStr
+                    txtLogContent.Text = reader.ReadToEnd()
                 End Using
             End Using
         Catch ex As Exception

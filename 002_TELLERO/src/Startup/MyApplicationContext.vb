@@ -73,7 +73,7 @@ Namespace Startup
                 Case FormWindowState.Normal
                     ' Fenster Abmessungen und Positionen ermitteln
                     If Programm.MyAppSettings.MainFormLocation.X <= 0 Or Programm.MyAppSettings.MainFormLocation.Y <= 0 Then
-                        ' Ungltige Fensterposition
+                        ' Ungültige Fensterposition
                         frm.WindowState = FormWindowState.Maximized
                     Else
                         ' Manual start position is needed, otherwise Windows Forms ignores the

@@ -89,9 +89,8 @@ Public Module Programm
         MyAppLog.WriteApplicationExit()
         '' Release Log File Connection
         System.Diagnostics.Trace.Listeners.Remove(MyAppLog)
-        ' Dispose is reached through IDisposable, after the listener is removed from Trace, so
-        ' nothing writes to a closed log.
-        CType(MyAppLog, Global.System.IDisposable).Dispose()
+        ' Dispose runs after the listener is removed from Trace, so nothing writes to a closed log.
+        MyAppLog.Dispose()
         MyAppLog = Nothing
         ' The update handler starts only after the log has been disposed, so this process no
         ' longer holds the session log file.
