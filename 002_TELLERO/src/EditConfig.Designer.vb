@@ -29,7 +29,7 @@ Partial Class EditConfig
         Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel()
         Me.dgvAccountData = New System.Windows.Forms.DataGridView()
         Me.pnlRegistration = New System.Windows.Forms.Panel()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.btnAddFirewallRule = New System.Windows.Forms.Button()
         Me.Label7 = New System.Windows.Forms.Label()
         Me.btnReset = New System.Windows.Forms.Button()
         Me.btnRegister = New System.Windows.Forms.Button()
@@ -165,7 +165,7 @@ Partial Class EditConfig
         '
         Me.pnlRegistration.BackColor = System.Drawing.Color.LemonChiffon
         Me.pnlRegistration.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
-        Me.pnlRegistration.Controls.Add(Me.Button1)
+        Me.pnlRegistration.Controls.Add(Me.btnAddFirewallRule)
         Me.pnlRegistration.Controls.Add(Me.Label7)
         Me.pnlRegistration.Controls.Add(Me.btnReset)
         Me.pnlRegistration.Controls.Add(Me.btnRegister)
@@ -180,15 +180,15 @@ Partial Class EditConfig
         Me.pnlRegistration.Size = New System.Drawing.Size(940, 94)
         Me.pnlRegistration.TabIndex = 0
         '
-        'Button1
+        'btnAddFirewallRule
         '
-        Me.Button1.Font = New System.Drawing.Font("Segoe UI", 10.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Button1.Location = New System.Drawing.Point(389, 52)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(218, 32)
-        Me.Button1.TabIndex = 7
-        Me.Button1.Text = "Add Firewall Rule SQL-AZURE"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.btnAddFirewallRule.Font = New System.Drawing.Font("Segoe UI", 10.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btnAddFirewallRule.Location = New System.Drawing.Point(389, 52)
+        Me.btnAddFirewallRule.Name = "btnAddFirewallRule"
+        Me.btnAddFirewallRule.Size = New System.Drawing.Size(218, 32)
+        Me.btnAddFirewallRule.TabIndex = 7
+        Me.btnAddFirewallRule.Text = "Add Firewall Rule SQL-AZURE"
+        Me.btnAddFirewallRule.UseVisualStyleBackColor = True
         '
         'Label7
         '
@@ -738,7 +738,7 @@ Partial Class EditConfig
     Friend WithEvents Panel1 As Panel
     Friend WithEvents imgServiceStatusImage As PictureBox
     Friend WithEvents cbxDemo As CheckBox
-    Friend WithEvents Button1 As Button
+    Friend WithEvents btnAddFirewallRule As Button
     Friend WithEvents txtOperationalUntil As TextBox
     Friend WithEvents Label6 As Label
     Friend WithEvents txtOperationalFrom As TextBox

@@ -128,7 +128,7 @@ Public Class EditConfig
 
         _es = New EncryptionServices("ENCRYPTION_KEY_PLACEHOLDER")
         _ShowDataEntryPanel = False
-        Button1.Visible = Environment.UserDomainName = "EXAMPLEDOM1"
+        btnAddFirewallRule.Visible = Environment.UserDomainName = "EXAMPLEDOM1"
         lblRestartRequired.Visible = False
     End Sub
 
@@ -333,7 +333,7 @@ Public Class EditConfig
     End Sub
 
 
-    Private Sub txtUserEmailAddress_TextChanged_1(sender As Object, e As EventArgs) Handles txtUserEmailAddress.TextChanged
+    Private Sub txtUserEmailAddress_TextChanged(sender As Object, e As EventArgs) Handles txtUserEmailAddress.TextChanged
         If txtUserEmailAddress.Text <> "" Then
             btnRequest.Enabled = True
         Else
@@ -673,13 +673,13 @@ Public Class EditConfig
         dgvAccountData.Columns(_colApiPassword).Visible = False
         dgvAccountData.Columns(_colDeleteButtonText).Visible = False
 
-        Dim tc As New DataGridViewImageColumn
-        tc.Name = "TrashColumn"
-        tc.Width = 60
-        tc.HeaderText = "Delete"
-        tc.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
-        tc.ValuesAreIcons = False
-        dgvAccountData.Columns.Add(tc)
+        Dim TrashColumn As New DataGridViewImageColumn
+        TrashColumn.Name = "TrashColumn"
+        TrashColumn.Width = 60
+        TrashColumn.HeaderText = "Delete"
+        TrashColumn.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
+        TrashColumn.ValuesAreIcons = False
+        dgvAccountData.Columns.Add(TrashColumn)
 
 
         Dim EditCommand As New DataGridViewImageColumn
@@ -707,14 +707,14 @@ Public Class EditConfig
         MoveDown.Image = New Bitmap(My.Resources.MoveDown)
         dgvAccountData.Columns.Add(MoveDown)
 
-        Dim ac As New DataGridViewImageColumn
-        ac.Name = "ApiColumn"
-        ac.Width = 60
-        ac.HeaderText = "API"
-        ac.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
-        ac.ValuesAreIcons = False
-        ac.Image = New Bitmap(My.Resources.ApiKey)
-        dgvAccountData.Columns.Add(ac)
+        Dim ApiColumn As New DataGridViewImageColumn
+        ApiColumn.Name = "ApiColumn"
+        ApiColumn.Width = 60
+        ApiColumn.HeaderText = "API"
+        ApiColumn.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
+        ApiColumn.ValuesAreIcons = False
+        ApiColumn.Image = New Bitmap(My.Resources.ApiKey)
+        dgvAccountData.Columns.Add(ApiColumn)
 
         Dim ToggleColumn As New DataGridViewImageColumn
         ToggleColumn.Name = "ApiServiceToggle"
@@ -775,14 +775,14 @@ Public Class EditConfig
         Next
     End Sub
 
-    Private Sub dataGridView1_CellBeginEdit(ByVal sender As Object, ByVal e As DataGridViewCellCancelEventArgs) Handles dgvAccountData.CellBeginEdit
+    Private Sub dgvAccountData_CellBeginEdit(ByVal sender As Object, ByVal e As DataGridViewCellCancelEventArgs) Handles dgvAccountData.CellBeginEdit
         If _HandleCellBeginEdit Then
             dgvAccountData.Rows(e.RowIndex).Cells(_colDescription).Style.BackColor = _CellSelectedBackColor
             dgvAccountData.Rows(e.RowIndex).Cells(_colDescription).Style.ForeColor = _CellSelectedForeColor
             _OriginalAccountDescription = dgvAccountData.Rows(e.RowIndex).Cells(_colDescription).FormattedValue
         End If
     End Sub
-    Private Sub dataGridView1_CellEndEdit(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles dgvAccountData.CellEndEdit
+    Private Sub dgvAccountData_CellEndEdit(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles dgvAccountData.CellEndEdit
         If _HandleCellBeginEdit Then
             dgvAccountData.Rows(e.RowIndex).Cells(_colDescription).Style.BackColor = _CellBackColor
             dgvAccountData.Rows(e.RowIndex).Cells(_colDescription).Style.ForeColor = _CellForeColor
@@ -801,7 +801,7 @@ Public Class EditConfig
         End If
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub btnAddFirewallRule_Click(sender As Object, e As EventArgs) Handles btnAddFirewallRule.Click
         Dim ipAddress As String = ApplicationConstants.ExternalIpAddress
         Dim connectionString = "Server=tcp:sql-server.example,1433;Initial Catalog=master;Persist Security Info=False;" &
                                "User ID=<DB-USER>;Password=<DB-PASSWORD>;MultipleActiveResultSets=False;Encrypt=True;TrustServerCertificate=False;Connection Timeout=30;"
