@@ -12,7 +12,7 @@ Public Class PreapareTradingViewChartData
     Private txtStockExchangeIsValid As Boolean = False
     Private txtIndexNameIsValid As Boolean = False
     Private txtRegularTradingStartIsValid As Boolean = False
-    Private txtRegularTradingEndeIsValid As Boolean = False
+    Private txtRegularTradingEndIsValid As Boolean = False
     Private isInputFullPathValid As Boolean
     Public Sub New()
 
@@ -30,7 +30,7 @@ Public Class PreapareTradingViewChartData
 
     Private Sub PreapareTradingViewChartData_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' display filename to the screen
-        lblFilename.Text = String.Format("{0}", Programm.MyStartupParams.StartupFileName)
+        lblFilename.Text = Programm.MyStartupParams.StartupFileName
         ' validate exists, content and condition
         isInputFullPathValid = ValidateInputFullPath(Programm.MyStartupParams.StartupFileName)
         ' On failure DisplayError has already hidden the mapping panel and turned the button into
@@ -55,7 +55,7 @@ Public Class PreapareTradingViewChartData
                     txtRegularTradingStart.Text = Trim(impTablData.TradingViewMappingBo.TradingViewRegularTimeStart)
                     txtRegularTradingStartIsValid = txtRegularTradingStart.Text <> ""
                     txtRegularTradingEnd.Text = Trim(impTablData.TradingViewMappingBo.TradingViewRegularTimeEnd)
-                    txtRegularTradingEndeIsValid = txtRegularTradingEnd.Text <> ""
+                    txtRegularTradingEndIsValid = txtRegularTradingEnd.Text <> ""
                 End Using
             Catch ex As Exception
                 ' A failed lookup is only logged. The form stays open so the values can be entered
@@ -200,11 +200,11 @@ Public Class PreapareTradingViewChartData
         End If
         PrepareButtonEnabler()
     End Sub
-    Private Sub txtRegularTradingEnde_Validated(sender As Object, e As EventArgs) Handles txtRegularTradingEnd.Validated
+    Private Sub txtRegularTradingEnd_Validated(sender As Object, e As EventArgs) Handles txtRegularTradingEnd.Validated
         If Trim(txtRegularTradingEnd.Text) = "" Then
-            txtRegularTradingEndeIsValid = False
+            txtRegularTradingEndIsValid = False
         Else
-            txtRegularTradingEndeIsValid = True
+            txtRegularTradingEndIsValid = True
         End If
         PrepareButtonEnabler()
     End Sub
@@ -213,7 +213,7 @@ Public Class PreapareTradingViewChartData
             txtStockExchangeIsValid And
             txtIndexNameIsValid And
             txtRegularTradingStartIsValid And
-            txtRegularTradingEndeIsValid Then
+            txtRegularTradingEndIsValid Then
             ' all fields has been entered
             lblResult.Text = "Ready for Prepare. Go ahead."
             lblResult.ForeColor = Color.Green

@@ -135,8 +135,8 @@ Public Class PriceDownload
                         Else
                             ' The import runs only when the transaction download reported no
                             ' error.
-                            Using IplDataLdrCtrl As New ImportAndUploadData(ApiCtrl, Startup.Programm.MyAppLog, Startup.Programm.MyAppSettings)
-                                IplDataLdrCtrl.DoImportApiData()
+                            Using ApiDataImport As New ImportAndUploadData(ApiCtrl, Startup.Programm.MyAppLog, Startup.Programm.MyAppSettings)
+                                ApiDataImport.DoImportApiData()
                             End Using
                             ApiCtrl.DoLogout()
                         End If
