@@ -132,7 +132,7 @@ namespace TELLERO.SoftwareUpdate
             MySoftwareUpdate = null;
             MyProcessController = null;
         }
-    }
 
-    #endregion SUB MAIN
+        #endregion SUB MAIN
+    }
 }
