@@ -411,7 +411,7 @@ Namespace BusinessLogic
                 Dim strPageSize As String = MetaData_Stufen2("pageSize").ToString()
                 Dim strPageNumber As String = MetaData_Stufen2("pageNumber").ToString()
                 Dim strTotalPages As String = MetaData_Stufen2("totalPages").ToString()
-                ' These two values drive the paging loop in DownloadTransactions. If either field
+                ' These two values drive the caller's paging loop over the prices. If either field
                 ' is missing or not numeric, CInt or the lookup throws, and the Catch below
                 ' handles it.
                 _DownloadedPage = CInt(strPageNumber)
